@@ -1,0 +1,71 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Security.Permissions;
+using Microsoft.WindowsCE.Forms;
+using Lantaro.Multi;
+using Win32;
+
+namespace Lantaro.Windows.Forms
+{
+	/// <summary>
+	/// This class encapsulates the hook when in run mode.
+	/// </summary>
+	internal class MessagePump : MessageWindow 
+	{
+        public event NotificationHandler NotifyClient;
+
+        public IntPtr pWinProc;
+        public IntPtr HtmlHwnd;
+        public Boolean ShowImages;
+        public Uri uri;
+        public string baseUrl = "";
+        private Boolean _bPocketPC2000;
+
+        public Boolean bPocketPC2000 
+		{
+			set { _bPocketPC2000 = value; }
+		}
+
+        private HTMLViewer htmlControl;
+		
+        /// <summary>
+        /// Specifies the constructor.
+        /// </summary>
+        /// <param name="html">The HTMLViewer control to reference.</param>
+		public MessagePump(HTMLViewer html) 
+        {
+            ShowImages = true;
+            _bPocketPC2000 = false;
+            htmlControl = html;
+		}
+
+        /// <summary>
+        /// Reads native text that may be either UTF-16 or ANSI. It is first decoded as Unicode. If
+        /// an ANSI conversion yields more characters, the ANSI result is used.
+        /// </summary>
+        private System.String ReadString(IntPtr pStr)
+        {
+            System.String sb = "";
+            try
+            {
+                sb = Marshal.PtrToStringUni(pStr);
+                System.Text.StringBuilder buffer;
+                Int32 mb2wcLength = HTMLView.MultiByteToWideChar(0, 0, pStr, -1, null, 0);
+                // A multibyte string read as UTF-16 comes out shorter, e.g. 10 ANSI bytes give
+                // about 5 characters, so the longer count picks the ANSI decoding.
+                if (mb2wcLength > sb.Length)
+                {
+                    buffer = new System.Text.StringBuilder(mb2wcLength);
+                    HTMLView.MultiByteToWideChar(0, 
+                        0, pStr, -1, buffer, mb2wcLength);
+                    sb = buffer.ToString();
+                }
+            }
+            catch
+            {
+                return sb;
+            }
+            return sb;
+        }
+    }
+}
