@@ -34,12 +34,16 @@ Partial Class BibleForm
         Me.LabelParallel = New System.Windows.Forms.Label
         Me.LabelBible1 = New System.Windows.Forms.Label
         Me.ComboBoxBible1 = New System.Windows.Forms.ComboBox
+        Me.ComboBoxBible1.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelBible2 = New System.Windows.Forms.Label
         Me.ComboBoxBible2 = New System.Windows.Forms.ComboBox
+        Me.ComboBoxBible2.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelBible3 = New System.Windows.Forms.Label
         Me.ComboBoxBible3 = New System.Windows.Forms.ComboBox
+        Me.ComboBoxBible3.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelBible4 = New System.Windows.Forms.Label
         Me.ComboBoxBible4 = New System.Windows.Forms.ComboBox
+        Me.ComboBoxBible4.DropDownStyle = ComboBoxStyle.DropDownList
         Me.TabControlBible.Parent = Me
         Me.TabPageCompare.Parent = Me.TabControlBible
         Me.TabPageParallel.Parent = Me.TabControlBible

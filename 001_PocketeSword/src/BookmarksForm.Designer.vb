@@ -23,6 +23,7 @@ Partial Public Class BookmarksForm
 	Private Sub InitializeComponent()
 		Me.LabelBookmarks = New System.Windows.Forms.Label
 		Me.ComboBoxCollections = New System.Windows.Forms.ComboBox
+		Me.ComboBoxCollections.DropDownStyle = ComboBoxStyle.DropDownList
 		Me.TextBoxCollection = New System.Windows.Forms.TextBox
 		Me.ListViewBookmarks = New System.Windows.Forms.ListView
 		Me.ButtonDelete = New System.Windows.Forms.Button

@@ -205,3 +205,7 @@ Public Class DevotionalsCollection
     End Function
 
 End Class
+
+Public Class CommentariesCollection
+    Inherits DictionariesCollection
+End Class

@@ -18,6 +18,7 @@ Partial Public Class DevotionalForm
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.LabelDevotional = New System.Windows.Forms.Label
         Me.ComboBoxDevotionals = New System.Windows.Forms.ComboBox
+        Me.ComboBoxDevotionals.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PanelDevotional = New System.Windows.Forms.Panel
         Me.HtmlViewerDevotional = New Lantaro.Windows.Forms.HTMLViewer
         Me.ContextMenuPopup = New System.Windows.Forms.ContextMenu

@@ -27,10 +27,13 @@ Partial Class FormatForm
         Me.LabelFormat = New System.Windows.Forms.Label
         Me.LabelFont = New System.Windows.Forms.Label
         Me.ComboBoxFont = New System.Windows.Forms.ComboBox
+        Me.ComboBoxFont.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelSize = New System.Windows.Forms.Label
         Me.ComboBoxSize = New System.Windows.Forms.ComboBox
+        Me.ComboBoxSize.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelColor = New System.Windows.Forms.Label
         Me.ComboBoxColor = New System.Windows.Forms.ComboBox
+        Me.ComboBoxColor.DropDownStyle = ComboBoxStyle.DropDownList
         Me.CheckBoxBold = New System.Windows.Forms.CheckBox
         Me.CheckBoxItalic = New System.Windows.Forms.CheckBox
         Me.CheckBoxUnderline = New System.Windows.Forms.CheckBox

@@ -63,7 +63,7 @@ Partial Public Class MainForm
         With FormResource
             .LabelResourcePath.Text = "Resource Location"
             Cursor.Current = Cursors.WaitCursor
-            Dim asPaths() As String = Directory.GetDirectories("\")
+            Dim asPaths() As String = Directory.GetDirectories(Environment.GetFolderPath(Environment.SpecialFolder.Personal))
             Dim sPath As String
             Dim oDirectoryInfo As DirectoryInfo
             Dim nodThis As TreeNode

@@ -9,7 +9,6 @@ Imports System.Windows.Forms
 
 Partial Module MainModule
 
-    Public Const CF_UNICODETEXT As Int32 = 13
 
     Public Sub DeletePrayerRequest(ByVal nID As Integer)
         Dim objConnection As SqlCeConnection

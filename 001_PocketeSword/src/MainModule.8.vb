@@ -608,7 +608,7 @@ Partial Module MainModule
 
         Dim nHeight, nWidth As Integer
 
-        g_sAppPath = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+        g_sAppPath = New Uri(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase).LocalPath.Replace("/", "\")
         g_sConfigPath = g_sAppPath.Substring(0, g_sAppPath.LastIndexOf(".")) & ".config"
         g_sAppPath = g_sAppPath.Substring(0, g_sAppPath.LastIndexOf("\"))
 

@@ -7,36 +7,7 @@ Imports System.Data.SqlServerCe
 ''' Application-wide state shared by the forms. SaveConfigSettings writes most of these fields to
 ''' the configuration file.
 ''' </summary>
-Module MainModule
-  Public g_bClearType As Boolean
-  Public g_sDefaultFont As String
-  Public g_sGreekFont As String
-  Public g_sHebrewFont As String
-  Public g_sLatinFont As String
-  Public g_sChineseFont As String
-  Public g_sCyrillicFont As String
-  Public g_sKoreanFont As String
-  Public g_sThaiFont As String
-  Public g_sConfigPath As String
-  Public g_sResourcePath As String
-  Public g_sReadingFilename As String
-  Public g_sNotesPath As String
-  Public g_sNoteFilename As String
-  Public g_sBibleKey As String
-  Public g_sTranslation As String
-  Public g_sParallel1 As String
-  Public g_sParallel2 As String
-  Public g_sParallel3 As String
-  Public g_sParallel4 As String
-  Public g_sCommentaryKey As String
-  Public g_sDictionaryKey As String
-  Public g_sDevotionalKey As String
-  Public g_sPopupBibleKey As String
-  Public g_sPopupStrongKey As String
-  Public g_sReadingBibleKey As String
-  Public g_sBookmarkCollectionKey As String
-  Public g_sCurrentReference As String
-  Public g_nHtmlTextSize As Int32
+Partial Module MainModule
   Public Bibles As BiblesCollection
   Public Commentaries As CommentariesCollection
   Public Dictionaries As DictionariesCollection
@@ -58,6 +29,17 @@ Module MainModule
     ptReference = 3
     ptSearch = 4
     ptStrong = 5
+  End Enum
+
+  Public Enum ReferenceType As Integer
+    Invalid = 0
+  End Enum
+
+  Public Enum VK As Integer
+    VK_LEFT = &H25
+    VK_UP = &H26
+    VK_RIGHT = &H27
+    VK_DOWN = &H28
   End Enum
 
   Public Enum SearchTypes As Integer

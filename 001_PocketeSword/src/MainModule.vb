@@ -26,6 +26,7 @@ Partial Module MainModule
     Public Const EM_SCROLL As Integer = &HB5
     Public Const SB_PAGEDOWN As Integer = 3
     Public Const SB_PAGEUP As Integer = 2
+    Public Const MOD_NULL As Integer = &H0
     Private Const GMEM_FIXED As Integer = &H0
     Private Const LMEM_ZEROINIT As Integer = &H40
     Private Const LPTR As Integer = &H40  ' Combines LMEM_FIXED & LMEM_ZEROINIT
@@ -54,6 +55,7 @@ Partial Module MainModule
 
     Public FormMain As MainForm
     Public FormBookmarks As BookmarksForm
+    Public FormCompare As CompareForm
     Public FormBible As BibleForm
     Public FormBlanks As BlanksForm
     Public FormDevotional As DevotionalForm
@@ -95,7 +97,7 @@ Partial Module MainModule
     Public g_sPrayerFilename As String = ""
     Public g_sReadingFilename As String = ""
     Public g_sMemoryFilename As String = ""
-    Public g_sNotesPath As String = "\My Documents"
+    Public g_sNotesPath As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
     Public g_sNoteFilename As String = ""
 
     Public g_sBibleKey As String = ""

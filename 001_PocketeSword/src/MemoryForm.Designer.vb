@@ -32,13 +32,17 @@ Partial Class MemoryForm
 		Me.TextBoxVerse = New System.Windows.Forms.TextBox
 		Me.LabelTranslation = New System.Windows.Forms.Label
 		Me.ComboBoxTranslation = New System.Windows.Forms.ComboBox
+		Me.ComboBoxTranslation.DropDownStyle = ComboBoxStyle.DropDownList
 		Me.LabelCategory = New System.Windows.Forms.Label
 		Me.ComboBoxCategory = New System.Windows.Forms.ComboBox
+		Me.ComboBoxCategory.DropDownStyle = ComboBoxStyle.DropDownList
 		Me.LabelStartDate = New System.Windows.Forms.Label
 		Me.LabelFrequency = New System.Windows.Forms.Label
 		Me.ComboBoxFrequency = New System.Windows.Forms.ComboBox
+		Me.ComboBoxFrequency.DropDownStyle = ComboBoxStyle.DropDownList
 		Me.HtmlViewerPreview = New Lantaro.Windows.Forms.HTMLViewer
 		Me.ComboBoxMemoryVerses = New System.Windows.Forms.ComboBox
+		Me.ComboBoxMemoryVerses.DropDownStyle = ComboBoxStyle.DropDownList
 		Me.MainMenuSIP = New System.Windows.Forms.MainMenu
 		Me.InputPanel1 = New Microsoft.WindowsCE.Forms.InputPanel
 		Me.LabelMemory.Parent = Me

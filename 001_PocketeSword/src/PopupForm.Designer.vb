@@ -19,6 +19,7 @@ Partial Class PopupForm
     <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
         Me.LabelPopup = New System.Windows.Forms.Label
         Me.ComboBoxResources = New System.Windows.Forms.ComboBox
+        Me.ComboBoxResources.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PanelPopup = New System.Windows.Forms.Panel
         Me.HtmlViewerPopup = New Lantaro.Windows.Forms.HTMLViewer
         Me.ContextMenuPopup = New System.Windows.Forms.ContextMenu

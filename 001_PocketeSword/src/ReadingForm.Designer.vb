@@ -26,7 +26,9 @@ Partial Public Class ReadingForm
     Private Sub InitializeComponent()
         Me.LabelReading = New System.Windows.Forms.Label
         Me.ComboBoxBibles = New System.Windows.Forms.ComboBox
+        Me.ComboBoxBibles.DropDownStyle = ComboBoxStyle.DropDownList
         Me.ComboBoxReadings = New System.Windows.Forms.ComboBox
+        Me.ComboBoxReadings.DropDownStyle = ComboBoxStyle.DropDownList
         Me.PictureBoxReading = New System.Windows.Forms.PictureBox
         Me.CheckBoxCompleted = New System.Windows.Forms.CheckBox
         Me.PanelReading = New System.Windows.Forms.Panel

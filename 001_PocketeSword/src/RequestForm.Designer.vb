@@ -33,9 +33,11 @@ Partial Class RequestForm
         Me.TextBoxTitle = New System.Windows.Forms.TextBox
         Me.LabelType = New System.Windows.Forms.Label
         Me.ComboBoxType = New System.Windows.Forms.ComboBox
+        Me.ComboBoxType.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelStartDate = New System.Windows.Forms.Label
         Me.LabelFrequency = New System.Windows.Forms.Label
         Me.ComboBoxFrequency = New System.Windows.Forms.ComboBox
+        Me.ComboBoxFrequency.DropDownStyle = ComboBoxStyle.DropDownList
         Me.TextBoxPrayer = New System.Windows.Forms.TextBox
         Me.ContextMenuPopup = New System.Windows.Forms.ContextMenu
         Me.MenuItemPopupUndo = New System.Windows.Forms.MenuItem
@@ -45,6 +47,7 @@ Partial Class RequestForm
         Me.MenuItemPopupPaste = New System.Windows.Forms.MenuItem
         Me.MenuItemPopupSelectAll = New System.Windows.Forms.MenuItem
         Me.ComboBoxRequests = New System.Windows.Forms.ComboBox
+        Me.ComboBoxRequests.DropDownStyle = ComboBoxStyle.DropDownList
         Me.MainMenuSIP = New System.Windows.Forms.MainMenu
         Me.InputPanel1 = New Microsoft.WindowsCE.Forms.InputPanel
         Me.LabelRequest.Parent = Me

@@ -33,6 +33,7 @@ Partial Class SearchForm
         Me.LabelSearch = New System.Windows.Forms.Label()
         Me.TextBoxSearch = New System.Windows.Forms.TextBox()
         Me.ComboBoxHistory = New System.Windows.Forms.ComboBox()
+        Me.ComboBoxHistory.DropDownStyle = ComboBoxStyle.DropDownList
         Me.ButtonSearch = New System.Windows.Forms.Button()
         Me.PanelOptions = New System.Windows.Forms.Panel()
         Me.RadioButtonAll = New System.Windows.Forms.RadioButton()
@@ -46,7 +47,9 @@ Partial Class SearchForm
         Me.RadioButtonOld = New System.Windows.Forms.RadioButton()
         Me.RadioButtonNew = New System.Windows.Forms.RadioButton()
         Me.ComboBoxStart = New System.Windows.Forms.ComboBox()
+        Me.ComboBoxStart.DropDownStyle = ComboBoxStyle.DropDownList
         Me.ComboBoxEnd = New System.Windows.Forms.ComboBox()
+        Me.ComboBoxEnd.DropDownStyle = ComboBoxStyle.DropDownList
         Me.LabelFound = New System.Windows.Forms.Label()
         Me.ListBoxSearch = New System.Windows.Forms.ListBox()
         Me.HtmlViewerSearch = New Lantaro.Windows.Forms.HTMLViewer()
