@@ -23,3 +23,21 @@ Public Class StartTests
     End Sub
 
 End Class
+
+Public Class InputPanelTests
+
+    <Fact>
+    Public Sub FocusOnTheNoteShowsTheSoftKeyboardAndItsHandlerMakesRoomForIt()
+        Dim sFolder As String = NewFolder()
+        MakeBible(sFolder, "KJV", True, True, 43, 3, 16, "For God so loved the world")
+        Start(sFolder)
+        Dim oForm As New VerseNoteForm
+        oForm.Show()
+        GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm.TextBoxVerseNote, New Object() {EventArgs.Empty})
+        Assert.True(g_bEnableSIP)
+        Assert.Equal(oForm.ClientSize.Height - 112 * g_nResScaler, oForm.TextBoxVerseNote.Height)
+        oForm.Close()
+        [Stop]()
+    End Sub
+
+End Class
