@@ -292,6 +292,9 @@ Public Class PopupForm
             Case PopupParents.ppDevotional
                 FormPopup.Text = ""
                 FormDevotional.Text = "Pocket e-Sword"
+            Case PopupParents.ppReading
+                FormPopup.Text = ""
+                FormReading.Text = "Pocket e-Sword"
             Case PopupParents.ppSearch
                 FormPopup.Text = ""
                 FormSearch.Text = "Pocket e-Sword"
