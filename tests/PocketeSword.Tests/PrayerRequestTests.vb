@@ -3,10 +3,13 @@ Imports System.Reflection
 ''' <summary>What a user does on the date pickers and message boxes of jobs 20-22.</summary>
 Friend Module DayPicking
 
-    ''' <summary>Picks a day on a date picker: sets it and closes its drop-down.</summary>
+    ''' <summary>Picks a day on a date picker: a tap on its arrow drops the calendar down, the day is picked and another tap closes it.</summary>
     Public Sub PickDate(ByVal oPicker As DateTimePicker, ByVal dateValue As Date)
+        Dim oArrow As New MouseEventArgs(MouseButtons.Left, 1, oPicker.Width - 4, oPicker.Height \ 2, 0)
+        Dim oMouseDown As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
+        oMouseDown.Invoke(oPicker, New Object() {oArrow})
         oPicker.Value = dateValue
-        GetType(DateTimePicker).GetMethod("OnCloseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oPicker, New Object() {EventArgs.Empty})
+        oMouseDown.Invoke(oPicker, New Object() {oArrow})
     End Sub
 
     ''' <summary>Presses the button sButton of Mono's message box (a Form named MessageBoxForm) once it shows, noting its text in asTexts.</summary>
