@@ -1,0 +1,250 @@
+Imports System.Reflection
+Imports Lantaro.Windows.Forms
+
+''' <summary>Jobs 15-19: search, bookmarks, highlights, verse notes and the note editor.</summary>
+Public Class StudyToolTests
+
+    ''' <summary>Starts the program on a small Bible in a new folder.</summary>
+    Private Function StartOnBible(Optional ByRef sFolder As String = Nothing) As MainForm
+        sFolder = NewFolder()
+        MakeBible(sFolder, "KJV", True, True,
+            1, 1, 1, "In the beginning God created the heaven and the earth.",
+            43, 3, 16, "For God so loved the world, that he gave his only begotten Son",
+            43, 3, 17, "For God sent not his Son into the world to condemn the world",
+            43, 4, 1, "When therefore the Lord knew how the Pharisees had heard",
+            62, 4, 8, "He that loveth not knoweth not God; for God is love.")
+        Return Start(sFolder)
+    End Function
+
+    ''' <summary>Answers the next message box with the button whose text is sButton.</summary>
+    Private Sub AnswerMessageBox(ByVal sButton As String)
+        Dim oTimer As New Timer With {.Interval = 20}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms
+                                        If oForm.GetType().Name = "MessageBoxForm" AndAlso oForm.Visible Then
+                                            oTimer.Dispose()
+                                            For Each oControl As Control In oForm.Controls
+                                                If TypeOf oControl Is Button AndAlso oControl.Text = sButton Then DirectCast(oControl, Button).PerformClick()
+                                            Next
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+    End Sub
+
+    ''' <summary>Runs a search from the toolbar's Search dialog over the whole Bible and returns the references found.</summary>
+    Private Function Search(ByVal oMain As MainForm, ByVal sWords As String, ByVal sType As String, ByVal bPartial As Boolean, ByVal sExclude As String, Optional ByVal bOk As Boolean = False) As String
+        Dim sFound As String = ""
+        WhenShown(Of SearchForm)(Sub(f)
+                                     f.TextBoxSearch.Text = sWords
+                                     CType(If(sType = "Any", f.RadioButtonAny, If(sType = "Phrase", f.RadioButtonPhrase, f.RadioButtonAll)), RadioButton).Checked = True
+                                     f.CheckBoxPartial.Checked = bPartial
+                                     f.TextBoxExclude.Text = sExclude
+                                     f.RadioButtonBible.Checked = True
+                                     f.ButtonSearch.PerformClick()
+                                     sFound = String.Join(", ", f.ListBoxSearch.Items.Cast(Of SearchClass).Select(Function(o) o.Reference))
+                                     Tap(PictureButtons(f)(If(bOk, 1, 0)))
+                                 End Sub)
+        Press(oMain.ToolBarButtonSearch)
+        Return sFound
+    End Function
+
+    <Fact>
+    Public Sub SearchFindsVersesPreviewsThemViewsAllAndGoesToTheChosenOne()
+        Dim oMain As MainForm = StartOnBible()
+        Dim sLabel As String = "", sPreview As String = "", sAll As String = ""
+        WhenShown(Of SearchForm)(Sub(f)
+                                     f.TextBoxSearch.Text = "world"
+                                     f.RadioButtonBible.Checked = True
+                                     f.ButtonSearch.PerformClick()
+                                     sLabel = f.LabelFound.Text & ", " & Shown(f.HtmlViewerSearch)
+                                     f.ListBoxSearch.SelectedIndex = 1
+                                     sPreview = Shown(f.HtmlViewerSearch)
+                                     WhenShown(Of PopupForm)(Sub(p)
+                                                                 sAll = Shown(p.HtmlViewerPopup)
+                                                                 p.Close()
+                                                             End Sub)
+                                     Tap(PictureButtons(f)(2))
+                                     Tap(PictureButtons(f)(1))
+                                 End Sub)
+        Press(oMain.ToolBarButtonSearch)
+        Assert.Equal("2 verses found, Joh 3:16  For God so loved the world, that he gave his only begotten Son", sLabel)
+        Assert.Contains("God sent not his Son", sPreview)
+        Assert.Contains("For God so loved", sAll)
+        Assert.Contains("God sent not", sAll)
+        Assert.Equal("Joh 3:17", g_sCurrentReference)
+        Assert.True(oMain.ToolBarButtonSearchNext.Enabled)
+        Press(oMain.ToolBarButtonSearchNext)
+        Assert.Equal("Joh 3:16", g_sCurrentReference)
+        Press(oMain.ToolBarButtonSearchPrevious)
+        Assert.Equal("Joh 3:17", g_sCurrentReference)
+        [Stop]()
+    End Sub
+
+    <Theory>
+    <InlineData("love", "All", False, "", "1Jn 4:8")>
+    <InlineData("love", "All", True, "", "Joh 3:16, 1Jn 4:8")>
+    <InlineData("God world", "All", False, "", "Joh 3:16, Joh 3:17")>
+    <InlineData("heaven love", "Any", False, "", "Gen 1:1, 1Jn 4:8")>
+    <InlineData("God is love", "Phrase", False, "", "1Jn 4:8")>
+    <InlineData("loved world", "Phrase", False, "", "")>
+    <InlineData("world", "All", False, "condemn", "Joh 3:16")>
+    Public Sub SearchMatchesWholeWordsPhrasesPartsAndExclusions(ByVal sWords As String, ByVal sType As String, ByVal bPartial As Boolean, ByVal sExclude As String, ByVal sExpected As String)
+        Dim oMain As MainForm = StartOnBible()
+        Assert.Equal(sExpected, Search(oMain, sWords, sType, bPartial, sExclude))
+        [Stop]()
+    End Sub
+
+    <Fact>
+    Public Sub BookmarksAddCollectionsAndReferencesDeleteResetAndGo()
+        Dim sFolder As String = Nothing
+        Dim oMain As MainForm = StartOnBible(sFolder)
+        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        Press(oMain.ToolBarButtonBookmarks)
+        Tap(PictureButtons(oMain.PanelBible)(1))
+        Assert.Equal("Joh 4:1", g_sCurrentReference)
+        Dim asCollections As New List(Of String), asItems As New List(Of String)
+        WhenShown(Of BookmarksForm)(Sub(f)
+                                        Dim aButtons As List(Of PictureButton) = PictureButtons(f)
+                                        Tap(aButtons(3))
+                                        f.TextBoxCollection.Text = "Study"
+                                        Tap(aButtons(5))
+                                        asCollections.Add(f.ComboBoxCollections.Text & f.ListViewBookmarks.Items.Count)
+                                        f.ComboBoxCollections.SelectedIndex = 0
+                                        asItems.Add(f.ListViewBookmarks.Items(0).Text)
+                                        f.ListViewBookmarks.Items(0).Selected = True
+                                        Tap(aButtons(1))
+                                    End Sub)
+        Press(oMain.ToolBarButtonBookmarks)
+        Assert.Equal({"Study0"}, asCollections)
+        Assert.Equal({"Joh 3:16"}, asItems)
+        Assert.Equal("Joh 3:16", g_sCurrentReference)
+        ' Delete the one bookmark, then reset and delete the Study collection.
+        WhenShown(Of BookmarksForm)(Sub(f)
+                                        f.ListViewBookmarks.Items(0).Selected = True
+                                        f.ButtonDelete.PerformClick()
+                                        asItems.Add(f.ListViewBookmarks.Items.Count)
+                                        f.ComboBoxCollections.SelectedIndex = 1
+                                        AnswerMessageBox("Yes")
+                                        Tap(PictureButtons(f)(2))
+                                        asCollections.Add(f.ComboBoxCollections.Items.Count & f.ComboBoxCollections.Text)
+                                        Tap(PictureButtons(f)(0))
+                                    End Sub)
+        Press(oMain.ToolBarButtonBookmarks)
+        Assert.Equal({"Joh 3:16", "0"}, asItems)
+        Assert.Equal({"Study0", "1Default"}, asCollections)
+        [Stop]()
+    End Sub
+
+    <Fact>
+    Public Sub HighlightColoursTheVerseInTheChapterAndRemovesIt()
+        Dim oMain As MainForm = StartOnBible()
+        For Each sColour As String In {"Yellow", "Green", "Delete"}
+            WhenShown(Of HighlightForm)(Sub(f)
+                                            CType(If(sColour = "Yellow", f.RadioButtonYellow, If(sColour = "Green", f.RadioButtonGreen, f.RadioButtonDelete)), RadioButton).Checked = True
+                                            Tap(PictureButtons(f)(1))
+                                        End Sub)
+            Press(oMain.ToolBarButtonHighlight)
+            If sColour = "Delete" Then
+                Assert.Null(Highlights("16"))
+                Assert.DoesNotContain("<span", GetBibleText())
+            Else
+                Assert.Equal(sColour.ToLower, Highlights("16").Color)
+                Assert.Equal(1, Highlights.Count)
+                Assert.Contains("<span class=""" & sColour.ToLower & """>For God so loved", GetBibleText())
+            End If
+        Next
+        [Stop]()
+    End Sub
+
+    <Fact>
+    Public Sub VerseNoteIsWrittenPreviewedEditedAndDeleted()
+        Dim oMain As MainForm = StartOnBible()
+        Dim asSeen As New List(Of String)
+        For Each sNote As String In {"First <b>note</b>", "Second note", ""}
+            WhenShown(Of VerseNoteForm)(Sub(f)
+                                            asSeen.Add(f.TextBoxVerseNote.Text)
+                                            f.TextBoxVerseNote.Text = sNote
+                                            WhenShown(Of PopupForm)(Sub(p)
+                                                                        asSeen.Add(Shown(p.HtmlViewerPopup))
+                                                                        p.Close()
+                                                                    End Sub)
+                                            Press(f.ToolBarButtonPreview)
+                                            Tap(PictureButtons(f)(1))
+                                        End Sub)
+            Press(oMain.ToolBarButtonVerseNote)
+            If sNote.Length > 0 Then
+                Assert.Equal(sNote, VerseNotes("16").Note)
+                Assert.Contains("16  [Note]  For God so loved", Shown(oMain.HtmlViewerBible))
+            Else
+                Assert.Null(VerseNotes("16"))
+                Assert.DoesNotContain("[Note]", Shown(oMain.HtmlViewerBible))
+            End If
+        Next
+        Assert.Equal({"", "First note", "First <b>note</b>", "Second note", "Second note", ""}, asSeen)
+        [Stop]()
+    End Sub
+
+    ''' <summary>Answers the next file dialog with the file sFile and its Save or Open button.</summary>
+    Private Sub AnswerFileDialog(ByVal sFile As String)
+        Dim oTimer As New Timer With {.Interval = 20}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms
+                                        If oForm.GetType().Name = "DialogForm" AndAlso oForm.Visible Then
+                                            oTimer.Dispose()
+                                            oForm.Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFile
+                                            oForm.Controls.OfType(Of Button).First(Function(b) b.Text = "Save" OrElse b.Text = "Open").PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+    End Sub
+
+    <Fact>
+    Public Sub EditorMakesOpensFormatsZoomsEditsAndSavesNotes()
+        Dim sFolder As String = Nothing
+        Dim oMain As MainForm = StartOnBible(sFolder)
+        File.WriteAllText(Path.Combine(sFolder, "Other.rtf"), "{\rtf1\ansi Other note\par}")
+        oMain.TabControlResources.SelectedTab = oMain.TabPageEditor
+        Assert.Same(oMain.MainMenuEditor, oMain.Menu)
+        AnswerFileDialog(Path.Combine(sFolder, "Study.rtf"))
+        oMain.MenuItemEditorNew.PerformClick()
+        Assert.Equal({"Other", "Study"}, oMain.ComboBoxFiles.Items.Cast(Of String))
+        Assert.Equal("Study", oMain.ComboBoxFiles.Text)
+        Assert.True(oMain.RichInkEditor.Enabled)
+        Dim oBox As RichTextBox = oMain.RichInkEditor.Controls(0)
+        oBox.Text = "Grace and peace"
+        oMain.MenuItemEditorSelectAll.PerformClick()
+        WhenShown(Of FormatForm)(Sub(f)
+                                     f.CheckBoxBold.CheckState = CheckState.Checked
+                                     f.ComboBoxSize.Text = "12"
+                                     Tap(PictureButtons(f)(1))
+                                 End Sub)
+        oMain.MenuItemEditorFormat.PerformClick()
+        Assert.True(oMain.RichInkEditor.SelectionFont.Bold)
+        Assert.Equal(12, oMain.RichInkEditor.SelectionFont.Size)
+        oMain.MenuItemEditor150.PerformClick()
+        Assert.Equal(RichInkZoomLevel.Large, oMain.RichInkEditor.ZoomLevel)
+        oMain.MenuItemEditorSelectAll.PerformClick()
+        oMain.MenuItemEditorCut.PerformClick()
+        Assert.Equal("", oBox.Text)
+        oMain.MenuItemEditorPaste.PerformClick()
+        Assert.Equal("Grace and peace", oBox.Text.TrimEnd())
+        Tap(PictureButtons(oMain.PanelEditor)(1))
+        oMain.ComboBoxFiles.SelectedIndex = 0
+        Assert.Equal("Other note", oBox.Text)
+        oMain.ComboBoxFiles.SelectedIndex = 1
+        Assert.Equal("Grace and peace", oBox.Text)
+        oMain.RichInkEditor.SelectAll()
+        Assert.True(oMain.RichInkEditor.SelectionFont.Bold)
+        [Stop]()
+        oMain = Start(sFolder)
+        Assert.Equal(sFolder, g_sNotesPath)
+        Assert.Equal("Study", oMain.ComboBoxFiles.Text)
+        Assert.Equal("Grace and peace", oMain.RichInkEditor.Controls(0).Text)
+        [Stop]()
+    End Sub
+
+End Class
