@@ -33,23 +33,6 @@ Public Class StudyToolTests
         oTimer.Start()
     End Sub
 
-    ''' <summary>Runs a search from the toolbar's Search dialog over the whole Bible and returns the references found.</summary>
-    Private Function Search(ByVal oMain As MainForm, ByVal sWords As String, ByVal sType As String, ByVal bPartial As Boolean, ByVal sExclude As String, Optional ByVal bOk As Boolean = False) As String
-        Dim sFound As String = ""
-        WhenShown(Of SearchForm)(Sub(f)
-                                     f.TextBoxSearch.Text = sWords
-                                     CType(If(sType = "Any", f.RadioButtonAny, If(sType = "Phrase", f.RadioButtonPhrase, f.RadioButtonAll)), RadioButton).Checked = True
-                                     f.CheckBoxPartial.Checked = bPartial
-                                     f.TextBoxExclude.Text = sExclude
-                                     f.RadioButtonBible.Checked = True
-                                     f.ButtonSearch.PerformClick()
-                                     sFound = String.Join(", ", f.ListBoxSearch.Items.Cast(Of SearchClass).Select(Function(o) o.Reference))
-                                     Tap(PictureButtons(f)(If(bOk, 1, 0)))
-                                 End Sub)
-        Press(oMain.ToolBarButtonSearch)
-        Return sFound
-    End Function
-
     <Fact>
     Public Sub SearchFindsVersesPreviewsThemViewsAllAndGoesToTheChosenOne()
         Dim oMain As MainForm = StartOnBible()
@@ -63,7 +46,7 @@ Public Class StudyToolTests
                                      sPreview = Shown(f.HtmlViewerSearch)
                                      WhenShown(Of PopupForm)(Sub(p)
                                                                  sAll = Shown(p.HtmlViewerPopup)
-                                                                 p.Close()
+                                                                 Tap(PictureButtons(p)(1))
                                                              End Sub)
                                      Tap(PictureButtons(f)(2))
                                      Tap(PictureButtons(f)(1))
@@ -83,63 +66,101 @@ Public Class StudyToolTests
     End Sub
 
     <Theory>
-    <InlineData("love", "All", False, "", "1Jn 4:8")>
-    <InlineData("love", "All", True, "", "Joh 3:16, 1Jn 4:8")>
-    <InlineData("God world", "All", False, "", "Joh 3:16, Joh 3:17")>
-    <InlineData("heaven love", "Any", False, "", "Gen 1:1, 1Jn 4:8")>
-    <InlineData("God is love", "Phrase", False, "", "1Jn 4:8")>
-    <InlineData("loved world", "Phrase", False, "", "")>
-    <InlineData("world", "All", False, "condemn", "Joh 3:16")>
-    Public Sub SearchMatchesWholeWordsPhrasesPartsAndExclusions(ByVal sWords As String, ByVal sType As String, ByVal bPartial As Boolean, ByVal sExclude As String, ByVal sExpected As String)
+    <InlineData("love", "All", False, "", "Bible", "1Jn 4:8")>
+    <InlineData("love", "All", True, "", "Bible", "Joh 3:16, 1Jn 4:8")>
+    <InlineData("God world", "All", False, "", "Bible", "Joh 3:16, Joh 3:17")>
+    <InlineData("heaven love", "Any", False, "", "Bible", "Gen 1:1, 1Jn 4:8")>
+    <InlineData("God is love", "Phrase", False, "", "Bible", "1Jn 4:8")>
+    <InlineData("loved world", "Phrase", False, "", "Bible", "")>
+    <InlineData("world", "All", False, "condemn", "Bible", "Joh 3:16")>
+    <InlineData("God", "All", False, "", "Old", "Gen 1:1")>
+    <InlineData("God", "All", False, "", "New", "Joh 3:16, Joh 3:17, 1Jn 4:8")>
+    <InlineData("God", "All", False, "", "", "Joh 3:16, Joh 3:17")>
+    Public Sub SearchMatchesWholeWordsPhrasesPartsExclusionsAndBookRanges(ByVal sWords As String, ByVal sType As String, ByVal bPartial As Boolean, ByVal sExclude As String, ByVal sRange As String, ByVal sExpected As String)
         Dim oMain As MainForm = StartOnBible()
-        Assert.Equal(sExpected, Search(oMain, sWords, sType, bPartial, sExclude))
+        Dim sFound As String = Nothing
+        WhenShown(Of SearchForm)(Sub(f)
+                                     f.TextBoxSearch.Text = sWords
+                                     CType(If(sType = "Any", f.RadioButtonAny, If(sType = "Phrase", f.RadioButtonPhrase, f.RadioButtonAll)), RadioButton).Checked = True
+                                     f.CheckBoxPartial.Checked = bPartial
+                                     f.TextBoxExclude.Text = sExclude
+                                     If sRange.Length > 0 Then CType(If(sRange = "Old", f.RadioButtonOld, If(sRange = "New", f.RadioButtonNew, f.RadioButtonBible)), RadioButton).Checked = True
+                                     f.ButtonSearch.PerformClick()
+                                     sFound = String.Join(", ", f.ListBoxSearch.Items.Cast(Of SearchClass).Select(Function(o) o.Reference))
+                                     Tap(PictureButtons(f)(0))
+                                 End Sub)
+        Press(oMain.ToolBarButtonSearch)
+        Assert.Equal(sExpected, sFound)
         [Stop]()
     End Sub
 
     <Fact>
-    Public Sub BookmarksAddCollectionsAndReferencesDeleteResetAndGo()
-        Dim sFolder As String = Nothing
-        Dim oMain As MainForm = StartOnBible(sFolder)
+    Public Sub BookmarksAddCollectionsAndReferencesGoResetAndDeleteCollections()
+        Dim oMain As MainForm = StartOnBible()
         WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
         Press(oMain.ToolBarButtonBookmarks)
         Tap(PictureButtons(oMain.PanelBible)(1))
         Assert.Equal("Joh 4:1", g_sCurrentReference)
-        Dim asCollections As New List(Of String), asItems As New List(Of String)
+        Dim asSeen As New List(Of String)
         WhenShown(Of BookmarksForm)(Sub(f)
                                         Dim aButtons As List(Of PictureButton) = PictureButtons(f)
                                         Tap(aButtons(3))
                                         f.TextBoxCollection.Text = "Study"
                                         Tap(aButtons(5))
-                                        asCollections.Add(f.ComboBoxCollections.Text & f.ListViewBookmarks.Items.Count)
+                                        asSeen.Add(f.ComboBoxCollections.Text & f.ListViewBookmarks.Items.Count)
                                         f.ComboBoxCollections.SelectedIndex = 0
-                                        asItems.Add(f.ListViewBookmarks.Items(0).Text)
+                                        asSeen.Add(f.ListViewBookmarks.Items(0).Text)
                                         f.ListViewBookmarks.Items(0).Selected = True
                                         Tap(aButtons(1))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
-        Assert.Equal({"Study0"}, asCollections)
-        Assert.Equal({"Joh 3:16"}, asItems)
         Assert.Equal("Joh 3:16", g_sCurrentReference)
-        ' Delete the one bookmark, then reset and delete the Study collection.
         WhenShown(Of BookmarksForm)(Sub(f)
-                                        f.ListViewBookmarks.Items(0).Selected = True
-                                        f.ButtonDelete.PerformClick()
-                                        asItems.Add(f.ListViewBookmarks.Items.Count)
                                         f.ComboBoxCollections.SelectedIndex = 1
                                         AnswerMessageBox("Yes")
                                         Tap(PictureButtons(f)(2))
-                                        asCollections.Add(f.ComboBoxCollections.Items.Count & f.ComboBoxCollections.Text)
+                                        asSeen.Add(f.ComboBoxCollections.Items.Count & f.ComboBoxCollections.Text & f.ListViewBookmarks.Items.Count)
+                                        AnswerMessageBox("Yes")
+                                        f.ButtonReset.PerformClick()
+                                        asSeen.Add(f.ListViewBookmarks.Items.Count)
                                         Tap(PictureButtons(f)(0))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
-        Assert.Equal({"Joh 3:16", "0"}, asItems)
-        Assert.Equal({"Study0", "1Default"}, asCollections)
+        Assert.Equal({"Study0", "Joh 3:16", "1Default1", "0"}, asSeen)
+        [Stop]()
+    End Sub
+
+    <Fact>
+    Public Sub DeletingABookmarkJustAddedDeletesThatOne()
+        Dim sFolder As String = Nothing
+        Dim oMain As MainForm = StartOnBible(sFolder)
+        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        Press(oMain.ToolBarButtonBookmarks)
+        Tap(PictureButtons(oMain.PanelBible)(1))
+        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        Press(oMain.ToolBarButtonBookmarks)
+        WhenShown(Of BookmarksForm)(Sub(f)
+                                        f.ListViewBookmarks.Items(1).Selected = True
+                                        f.ButtonDelete.PerformClick()
+                                        Tap(PictureButtons(f)(0))
+                                    End Sub)
+        Press(oMain.ToolBarButtonBookmarks)
+        [Stop]()
+        oMain = Start(sFolder)
+        Dim asItems As String() = Nothing
+        WhenShown(Of BookmarksForm)(Sub(f)
+                                        asItems = f.ListViewBookmarks.Items.Cast(Of ListViewItem).Select(Function(o) o.Text).ToArray()
+                                        Tap(PictureButtons(f)(0))
+                                    End Sub)
+        Press(oMain.ToolBarButtonBookmarks)
+        Assert.Equal({"Joh 3:16"}, asItems)
         [Stop]()
     End Sub
 
     <Fact>
     Public Sub HighlightColoursTheVerseInTheChapterAndRemovesIt()
         Dim oMain As MainForm = StartOnBible()
+        ClickLink(oMain.HtmlViewerBible, "Joh_3:17")
         For Each sColour As String In {"Yellow", "Green", "Delete"}
             WhenShown(Of HighlightForm)(Sub(f)
                                             CType(If(sColour = "Yellow", f.RadioButtonYellow, If(sColour = "Green", f.RadioButtonGreen, f.RadioButtonDelete)), RadioButton).Checked = True
@@ -147,12 +168,12 @@ Public Class StudyToolTests
                                         End Sub)
             Press(oMain.ToolBarButtonHighlight)
             If sColour = "Delete" Then
-                Assert.Null(Highlights("16"))
+                Assert.Null(Highlights("17"))
                 Assert.DoesNotContain("<span", GetBibleText())
             Else
-                Assert.Equal(sColour.ToLower, Highlights("16").Color)
+                Assert.Equal(sColour.ToLower, Highlights("17").Color)
                 Assert.Equal(1, Highlights.Count)
-                Assert.Contains("<span class=""" & sColour.ToLower & """>For God so loved", GetBibleText())
+                Assert.Contains("<span class=""" & sColour.ToLower & """>For God sent not", GetBibleText())
             End If
         Next
         [Stop]()
@@ -168,7 +189,7 @@ Public Class StudyToolTests
                                             f.TextBoxVerseNote.Text = sNote
                                             WhenShown(Of PopupForm)(Sub(p)
                                                                         asSeen.Add(Shown(p.HtmlViewerPopup))
-                                                                        p.Close()
+                                                                        Tap(PictureButtons(p)(1))
                                                                     End Sub)
                                             Press(f.ToolBarButtonPreview)
                                             Tap(PictureButtons(f)(1))
