@@ -73,6 +73,7 @@ Public Class StudyToolTests
     <InlineData("God is love", "Phrase", False, "", "Bible", "1Jn 4:8")>
     <InlineData("loved world", "Phrase", False, "", "Bible", "")>
     <InlineData("world", "All", False, "condemn", "Bible", "Joh 3:16")>
+    <InlineData("God", "Any", False, "condemn heaven", "Bible", "Joh 3:16, 1Jn 4:8")>
     <InlineData("God", "All", False, "", "Old", "Gen 1:1")>
     <InlineData("God", "All", False, "", "New", "Joh 3:16, Joh 3:17, 1Jn 4:8")>
     <InlineData("God", "All", False, "", "", "Joh 3:16, Joh 3:17")>
@@ -265,6 +266,13 @@ Public Class StudyToolTests
         Assert.Equal(sFolder, g_sNotesPath)
         Assert.Equal("Study", oMain.ComboBoxFiles.Text)
         Assert.Equal("Grace and peace", oMain.RichInkEditor.Controls(0).Text)
+        Dim sMore As String = Directory.CreateDirectory(Path.Combine(sFolder, "More")).FullName
+        File.WriteAllText(Path.Combine(sMore, "Third.rtf"), "{\rtf1\ansi Third note\par}")
+        AnswerFileDialog(Path.Combine(sMore, "Third.rtf"))
+        Tap(PictureButtons(oMain.PanelEditor)(0))
+        Assert.Equal(sMore, g_sNotesPath)
+        Assert.Equal({"Third"}, oMain.ComboBoxFiles.Items.Cast(Of String))
+        Assert.Equal("Third note", oMain.RichInkEditor.Controls(0).Text)
         [Stop]()
     End Sub
 
