@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Lantaro.Windows.Forms
 
 ''' <summary>Jobs 15-19: search, bookmarks, highlights, verse notes and the note editor.</summary>
@@ -62,6 +61,14 @@ Public Class StudyToolTests
         Assert.Equal("Joh 3:16", g_sCurrentReference)
         Press(oMain.ToolBarButtonSearchPrevious)
         Assert.Equal("Joh 3:17", g_sCurrentReference)
+        ' A search cancelled clears the results and the stepping through them.
+        WhenShown(Of SearchForm)(Sub(f)
+                                     f.ButtonSearch.PerformClick()
+                                     Tap(PictureButtons(f)(0))
+                                 End Sub)
+        Press(oMain.ToolBarButtonSearch)
+        Assert.False(oMain.ToolBarButtonSearchNext.Enabled)
+        Assert.Equal(0, SearchList.Count)
         [Stop]()
     End Sub
 
