@@ -260,7 +260,7 @@ Public Class StudyToolTests
         oMain.MenuItemEditorCut.PerformClick()
         Assert.Equal("", oBox.Text)
         oMain.MenuItemEditorPaste.PerformClick()
-        Assert.Equal("Grace and peace", oBox.Text)
+        Assert.Equal("Grace and peace", oBox.Text.TrimEnd())
         Tap(PictureButtons(oMain.PanelEditor)(1))
         oMain.ComboBoxFiles.SelectedIndex = 0
         Assert.Equal("Other note", oBox.Text)

@@ -186,14 +186,9 @@ namespace Lantaro.Windows.Forms
 			box.Copy();
 		}
 
-		/// <summary>
-		/// Pastes the clipboard; rich text goes in without the \par that ends its last paragraph.
-		/// </summary>
 		public void Paste()
 		{
-			string rtf = Clipboard.GetData(DataFormats.Rtf) as string;
-			if (rtf == null) box.Paste();
-			else box.SelectedRtf = Regex.Replace(rtf, @"\\par[\s\0]*\}[\s\0]*$", "}");
+			box.Paste();
 		}
 
 		public void SelectAll()
