@@ -94,11 +94,11 @@ Module StringModule
         For nPos = 1 To Len(sText)
             nChar = Asc(Mid(sText, nPos, 1))
             ' An apostrophe stays in the word only after a lowercase letter (codes 97 to 122).
-            ' Otherwise -1 turns it into a separator.
+            ' Otherwise it counts as a space, a separator that ends the word before it whole.
             If nChar = 39 Then
                 '   Special case the apostrophe
                 If Asc(Mid(sText, nPos - 1, 1)) < 97 Or Asc(Mid(sText, nPos - 1, 1)) > 122 Then
-                    nChar = -1
+                    nChar = 32
                 End If
             End If
             If nChar = 45 Then
@@ -151,8 +151,9 @@ Module StringModule
 
     ''' <summary>
     ''' Replace that matches only whole words. The characters on either side must be separators by
-    ''' the listed codes, checked after UCase. A count of -1 replaces every match, and Compare
-    ''' defaults to binary.
+    ''' the listed codes, checked after UCase; an apostrophe after a match that ends in a letter other
+    ''' than a lowercase one is a separator too, as in GetWordOccurrences. A count of -1 replaces
+    ''' every match, and Compare defaults to binary.
     ''' </summary>
     Private Function ReplaceWord(ByRef source As String, ByRef Find As String, ByRef ReplaceStr As String, Optional ByVal Start As Integer = 1, Optional ByRef count As Integer = -1, Optional ByRef Compare As CompareMethod = 0) As String
 
@@ -194,7 +195,7 @@ Module StringModule
                 ' The appended space makes the end of the text read as a space instead of an empty
                 ' string, so a word at the very end still matches.
                 nCheck = Asc(UCase(Mid(ReplaceWord, Pos + Len(Find), 1)) & " ")
-                If nCheck <= 38 Or (nCheck >= 40 And nCheck <= 44) Or (nCheck >= 46 And nCheck <= 61) Or (nCheck >= 63 And nCheck <= 64) Or (nCheck >= 91 And nCheck <= 96) Or (nCheck >= 123 And nCheck <= 191) Then
+                If nCheck <= 38 Or (nCheck = 39 AndAlso Not Mid(ReplaceWord, Pos + FindLength - 1, 1) Like "[a-z]") Or (nCheck >= 40 And nCheck <= 44) Or (nCheck >= 46 And nCheck <= 61) Or (nCheck >= 63 And nCheck <= 64) Or (nCheck >= 91 And nCheck <= 96) Or (nCheck >= 123 And nCheck <= 191) Then
                     bFind = True
                 ElseIf nCheck = 45 Then
                     nCheck = Asc(UCase(Mid(ReplaceWord, Pos + Len(Find) + 1, 1)) & " ")
