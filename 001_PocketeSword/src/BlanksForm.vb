@@ -43,8 +43,9 @@ Public Class BlanksForm
 
     ''' <summary>
     ''' m_nRandom1 to m_nRandom6 hold the 1-based word positions of the blanks in ascending order. A
-    ''' value of 0 marks an unused slot; a verse with fewer words has fewer blanks. They are set
-    ''' only in BuildBlanksTest.
+    ''' value of 0 marks an unused slot; a verse with fewer words has fewer blanks, and the unused
+    ''' slots come first, so the last blank is always m_nRandom6. They are set only in
+    ''' BuildBlanksTest.
     ''' </summary>
     Private m_nRandom1 As Integer
     Private m_nRandom2 As Integer
@@ -53,8 +54,8 @@ Public Class BlanksForm
     Private m_nRandom5 As Integer
     Private m_nRandom6 As Integer
     ''' <summary>
-    ''' The blank currently being asked for. It is set to m_nRandom1 at the start and advanced to
-    ''' the next stored position on each correct pick.
+    ''' The blank currently being asked for. It is set to the first slot in use at the start and
+    ''' advanced to the next stored position on each correct pick.
     ''' </summary>
     Private m_nWordPosition As Integer
 
@@ -1599,8 +1600,10 @@ Public Class BlanksForm
         m_nRandom6 = 0
 
         ' Walking positions in ascending order stores the blanks in reading order, whatever order
-        ' they were drawn in. Example: draws 8, 2, 5 become m_nRandom1 = 2, m_nRandom2 = 5,
-        ' m_nRandom3 = 8. The handlers rely on this order to step through the blanks.
+        ' they were drawn in, in the last slots. Example: draws 8, 2, 5 become m_nRandom4 = 2,
+        ' m_nRandom5 = 5, m_nRandom6 = 8. The handlers rely on this order to step through the
+        ' blanks, and end the verse at m_nRandom6.
+        If nWordOccurrenceCount < 7 Then nReplaced = 7 - Math.Max(nWordOccurrenceCount, 2)
         For nLoop = 1 To WordOccurrences.Count
             If nLoop = nRandom1 Or nLoop = nRandom2 Or nLoop = nRandom3 Or nLoop = nRandom4 _
                 Or nLoop = nRandom5 Or nLoop = nRandom6 Then
@@ -1701,8 +1704,8 @@ Public Class BlanksForm
         RadioButtonBlanks4.Visible = IIf(nWordOccurrenceCount >= 4, True, False)
         RadioButtonBlanks3.Visible = IIf(nWordOccurrenceCount >= 3, True, False)
         RadioButtonBlanks2.Visible = IIf(nWordOccurrenceCount >= 2, True, False)
-        ' Start with the first blank in reading order.
-        m_nWordPosition = m_nRandom1
+        ' Start with the first blank in reading order, in the first slot in use.
+        m_nWordPosition = Choose(8 - Math.Min(Math.Max(nWordOccurrenceCount, 2), 7), m_nRandom1, m_nRandom2, m_nRandom3, m_nRandom4, m_nRandom5, m_nRandom6)
         ' This also unchecks all six buttons, so no pick from the previous verse stays selected.
         ' The resulting CheckedChanged events exit at their guards.
         RandomChoices(m_nWordPosition)
