@@ -1,0 +1,300 @@
+Imports System.Reflection
+Imports Lantaro.Windows.Forms
+
+''' <summary>Job 23, Scripture Memory: MemorizeForm, MemoryForm, Review and the four tests.</summary>
+Public Class ScriptureMemoryTests
+
+    ''' <summary>Verses whose distinct words differ in length, so a blank's length names its word.</summary>
+    Private Shared ReadOnly Verses() As Object = { _
+        19, 23, 1, "The LORD'S my shepherd", _
+        43, 11, 35, "Jesus wept.", _
+        43, 3, 16, "For God so loved the world", _
+        19, 150, 6, "Amen.", _
+        19, 150, 1, "O ye all, LORD; bless", _
+        19, 150, 2, "O ye all, LORD; bless people", _
+        19, 150, 3, "O ye all, LORD; bless people praises"}
+
+    ''' <summary>Starts the program on a Bible of Verses, stores the memory verses (reference, category,
+    ''' frequency, start) as MemoryForm's OK does, and runs act inside MemorizeForm opened from the menu.</summary>
+    Private Shared Sub InMemorize(ByVal act As Action(Of MemorizeForm), ByVal ParamArray aMemory() As Object)
+        Dim sFolder As String = NewFolder()
+        MakeBible(sFolder, "KJV", True, True, Verses)
+        Dim oMain As MainForm = Start(sFolder)
+        For n As Integer = 0 To aMemory.Length - 1 Step 4
+            AddMemoryVerse(aMemory(n), "KJV", aMemory(n + 1), aMemory(n + 2), aMemory(n + 3))
+        Next
+        Dim oError As Exception = Nothing
+        WhenShown(Of MemorizeForm)(Sub(f)
+                                       Try
+                                           act(f)
+                                       Catch ex As Exception
+                                           oError = ex
+                                       End Try
+                                       Tap(PictureButtons(f)(0))
+                                   End Sub)
+        oMain.MenuItemScriptureMemory.PerformClick()
+        [Stop]()
+        If oError IsNot Nothing Then Throw New Exception("In MemorizeForm", oError)
+    End Sub
+
+    ''' <summary>Runs act on the message box's strings once it shows, then closes it with nResult.</summary>
+    Private Shared Sub WhenMessage(ByVal act As Action(Of String), Optional ByVal nResult As DialogResult = DialogResult.OK)
+        Dim oTimer As New Timer With {.Interval = 20}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms
+                                        If oForm.GetType().Name.Contains("MessageBox") AndAlso oForm.Visible Then
+                                            oTimer.Stop()
+                                            oTimer.Dispose()
+                                            Dim sText As String = ""
+                                            For Each oField As FieldInfo In oForm.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
+                                                If oField.FieldType Is GetType(String) Then sText &= CStr(oField.GetValue(oForm)) & "|"
+                                            Next
+                                            act(sText)
+                                            oForm.DialogResult = nResult
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+    End Sub
+
+    ''' <summary>The last score message shown, or Nothing.</summary>
+    Private Shared s_sScore As String
+
+    ''' <summary>Opens a test dialog with its button and runs act inside it, with every score message
+    ''' answered into s_sScore; the dialog is then closed with its OK.</summary>
+    Private Shared Function RunTest(Of T As Form)(ByVal oButton As Button, ByVal act As Func(Of T, String)) As String
+        Dim sResult As String = Nothing
+        WhenShown(Of T)(Sub(d)
+                            s_sScore = Nothing
+                            WhenMessage(Sub(s) s_sScore = s)
+                            Try
+                                sResult = act(d)
+                            Catch ex As Exception
+                                sResult = ex.ToString()
+                            End Try
+                            Tap(PictureButtons(d)(0))
+                        End Sub)
+        oButton.PerformClick()
+        Return sResult
+    End Function
+
+    Private Shared Sub Raise(ByVal oControl As Control, ByVal sMethod As String)
+        oControl.GetType().GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The verses MemorizeForm lists: category, reference and Bible of each.</summary>
+    Private Shared Function Listed(ByVal f As MemorizeForm) As String
+        Dim sListed As String = ""
+        For Each oItem As ListViewItem In f.ListViewMemorize.Items
+            sListed &= oItem.Text & " " & oItem.SubItems(1).Text & " " & oItem.SubItems(2).Text & ";"
+        Next
+        Return sListed
+    End Function
+
+    <Fact>
+    Public Sub MemoryFormAddsEditsAndDeletesAVerse()
+        Dim sPreview As String = "", sEditPreview As String = "", sAsk As String = "", aLists As New List(Of String)
+        InMemorize(Sub(f)
+                       WhenShown(Of MemoryForm)(Sub(m)
+                                                    m.TextBoxVerse.Text = "John 11:35"
+                                                    Raise(m.TextBoxVerse, "OnLostFocus")
+                                                    m.ComboBoxCategory.SelectedIndex = m.ComboBoxCategory.Items.IndexOf("Faith")
+                                                    sPreview = Shown(m.HtmlViewerPreview)
+                                                    Tap(PictureButtons(m)(1))
+                                                End Sub)
+                       f.ButtonAdd.PerformClick()
+                       aLists.Add(Listed(f))
+                       WhenShown(Of MemoryForm)(Sub(m)
+                                                    sEditPreview = Shown(m.HtmlViewerPreview)
+                                                    m.TextBoxVerse.Text = "Ps 23:1"
+                                                    Raise(m.TextBoxVerse, "OnLostFocus")
+                                                    m.ComboBoxCategory.SelectedIndex = m.ComboBoxCategory.Items.IndexOf("Hope")
+                                                    Tap(PictureButtons(m)(1))
+                                                End Sub)
+                       f.ButtonEdit.PerformClick()
+                       aLists.Add(Listed(f))
+                       WhenShown(Of MemoryForm)(Sub(m)
+                                                    m.TextBoxVerse.Text = ""
+                                                    WhenMessage(Sub(s) sAsk = s, DialogResult.Yes)
+                                                    Tap(PictureButtons(m)(1))
+                                                End Sub)
+                       f.ButtonEdit.PerformClick()
+                       aLists.Add(Listed(f))
+                   End Sub)
+        Assert.Contains("Jesus wept.", sPreview)
+        Assert.Contains("Faith", sPreview)
+        Assert.Contains("Jesus wept.", sEditPreview)
+        Assert.Contains("delete", sAsk)
+        Assert.Equal({"Faith Joh 11:35 KJV;", "Hope Psa 23:1 KJV;", ""}, aLists.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub MemorizeFormListsTheVersesDueOnThePickedDay()
+        Dim aLists As New List(Of String), bEnabled As Boolean = True
+        Dim dStart As New Date(2026, 3, 1)
+        InMemorize(Sub(f)
+                       For Each dDay As Date In {New Date(2026, 2, 28), New Date(2026, 3, 1), New Date(2026, 3, 2), New Date(2026, 3, 8), New Date(2026, 4, 1)}
+                           f.DateTimePickerMemorize.Value = dDay
+                           Raise(f.DateTimePickerMemorize, "OnCloseUp")
+                           aLists.Add(Listed(f))
+                           If dDay < dStart Then bEnabled = f.ButtonReview.Enabled Or f.ButtonBlanks.Enabled
+                       Next
+                   End Sub, _
+                   "Daily", "(none)", 1, dStart, "Weekly", "(none)", 2, dStart, "Monthly", "(none)", 3, dStart, "Memorized", "(none)", 5, dStart)
+        Assert.Equal({"", _
+                      "(none) Daily KJV;(none) Weekly KJV;(none) Monthly KJV;", _
+                      "(none) Daily KJV;", _
+                      "(none) Daily KJV;(none) Weekly KJV;", _
+                      "(none) Daily KJV;(none) Monthly KJV;"}, aLists.ToArray())
+        Assert.False(bEnabled)
+    End Sub
+
+    <Fact>
+    Public Sub ReviewStepsThroughTheDueVerses()
+        Dim aShown As New List(Of String)
+        InMemorize(Sub(f)
+                       WhenShown(Of ReviewForm)(Sub(r)
+                                                    aShown.Add(Shown(r.HtmlViewerReview))
+                                                    r.ButtonNext.PerformClick()
+                                                    aShown.Add(Shown(r.HtmlViewerReview))
+                                                    r.ButtonNext.PerformClick()
+                                                    aShown.Add(Shown(r.HtmlViewerReview))
+                                                    r.ButtonPrevious.PerformClick()
+                                                    aShown.Add(Shown(r.HtmlViewerReview))
+                                                    Tap(PictureButtons(r)(0))
+                                                End Sub)
+                       f.ButtonReview.PerformClick()
+                   End Sub, "Joh 11:35", "(none)", 1, Today, "Psa 23:1", "Hope", 1, Today)
+        Assert.Equal(4, aShown.Count)
+        Assert.Contains("Joh 11:35 KJV", aShown(0))
+        Assert.Contains("Jesus wept.", aShown(0))
+        Assert.Contains("Hope", aShown(1))
+        Assert.Contains("The LORD'S my shepherd", aShown(1))
+        Assert.Contains("Jesus wept.", aShown(2))
+        Assert.Contains("Psa 23:1 KJV", aShown(3))
+    End Sub
+
+    ''' <summary>The length of the first blank the viewer shows.</summary>
+    Private Shared Function BlankLength(ByVal oViewer As HTMLViewer) As Integer
+        Dim sShown As String = Shown(oViewer)
+        Dim nStart As Integer = sShown.IndexOf(ChrW(&H1E))
+        If nStart < 0 Then Return 0
+        Dim nEnd As Integer = nStart + 1
+        While nEnd < sShown.Length AndAlso sShown(nEnd) = "_"c
+            nEnd += 1
+        End While
+        Return nEnd - nStart - 1
+    End Function
+
+    <Theory>
+    <InlineData("Joh 11:35", 1, "1 mistake")>
+    <InlineData("Psa 150:6", 0, "no mistakes")>
+    <InlineData("Psa 23:1", 1, "1 mistake")>
+    <InlineData("Psa 150:1", 2, "2 mistake")>
+    <InlineData("Psa 150:2", 1, "1 mistake")>
+    <InlineData("Psa 150:3", 1, "1 mistake")>
+    Public Sub FillInTheBlanksEndsEachVerseWithItsScore(ByVal sReference As String, ByVal nWrong As Integer, ByVal sScore As String)
+        Dim sResult As String = Nothing
+        InMemorize(Sub(f)
+                       sResult = RunTest(Of BlanksForm)(f.ButtonBlanks, _
+                           Function(b)
+                               Dim aButtons() As RadioButton = {b.RadioButtonBlanks1, b.RadioButtonBlanks2, b.RadioButtonBlanks3, b.RadioButtonBlanks4, b.RadioButtonBlanks5, b.RadioButtonBlanks6}
+                               Dim nSteps As Integer = 0
+                               While s_sScore Is Nothing AndAlso nSteps < 12
+                                   Dim nLength As Integer = BlankLength(b.HtmlViewerBlanks)
+                                   Dim bRight As Boolean = nSteps >= nWrong
+                                   For Each oButton As RadioButton In aButtons
+                                       If oButton.Visible AndAlso Not oButton.Checked AndAlso (oButton.Text.Length = nLength) = bRight Then
+                                           oButton.Checked = True
+                                           Exit For
+                                       End If
+                                   Next
+                                   nSteps += 1
+                               End While
+                               Return s_sScore & BlankLength(b.HtmlViewerBlanks)
+                           End Function)
+                   End Sub, sReference, "(none)", 1, Today)
+        Assert.Contains(sScore, sResult)
+        Assert.NotEqual("0", sResult.Substring(sResult.Length - 1))
+    End Sub
+
+    <Fact>
+    Public Sub FirstLetterBlanksEveryWordAndScoresTheTaps()
+        Dim sFirst As String = Nothing, sResult As String = Nothing
+        InMemorize(Sub(f)
+                       sResult = RunTest(Of LetterForm)(f.ButtonLetter, _
+                           Function(l)
+                               sFirst = Shown(l.HtmlViewerLetter)
+                               For Each sLetter As String In {"X", "T", "L", "S", "M", "S"}
+                                   ClickLink(l.HtmlViewerLink, sLetter)
+                               Next
+                               Return s_sScore
+                           End Function)
+                   End Sub, "Psa 23:1", "Hope", 1, Today)
+        Assert.DoesNotContain("LORD", sFirst)
+        Assert.Contains(ChrW(&H1E) & "____'" & ChrW(&H1E) & "_ ", sFirst)
+        Assert.Contains("Correct, with 1 mistake(s).", sResult)
+    End Sub
+
+    <Fact>
+    Public Sub WordPositionTakesTheWordsInTheirOrder()
+        Dim sShown As String = Nothing, sResult As String = Nothing
+        InMemorize(Sub(f)
+                       sResult = RunTest(Of PositionForm)(f.ButtonPosition, _
+                           Function(p)
+                               For Each sWord As String In {"WEPT", "JESUS", "WEPT"}
+                                   For n As Integer = 0 To p.ListBoxPosition.Items.Count - 1
+                                       If p.ListBoxPosition.Items(n).Description = sWord Then
+                                           p.ListBoxPosition.SelectedIndex = n
+                                           Exit For
+                                       End If
+                                   Next
+                                   If sShown Is Nothing Then sShown = Shown(p.HtmlViewerPosition)
+                               Next
+                               Return s_sScore
+                           End Function)
+                   End Sub, "Joh 11:35", "(none)", 1, Today)
+        Assert.Contains(ChrW(&H1E) & "_____ " & ChrW(&H1E) & "____.", sShown)
+        Assert.Contains("Correct, with 1 mistake(s).", sResult)
+    End Sub
+
+    <Fact>
+    Public Sub MatchTheReferenceOffersTheDueVersesAndScoresThePick()
+        Dim sResult As String = Nothing
+        InMemorize(Sub(f)
+                       sResult = RunTest(Of ReferenceForm)(f.ButtonReference, _
+                           Function(r)
+                               Dim aButtons() As RadioButton = {r.RadioButtonReference1, r.RadioButtonReference2, r.RadioButtonReference3, r.RadioButtonReference4, r.RadioButtonReference5, r.RadioButtonReference6}
+                               Dim sShown As String = Shown(r.HtmlViewerReference)
+                               Dim sRight As String = If(sShown.Contains("wept"), "Joh 11:35", If(sShown.Contains("LORD"), "Psa 23:1", "Joh 3:16"))
+                               Dim sOffered As String = ""
+                               For Each oButton As RadioButton In aButtons
+                                   If oButton.Visible Then sOffered &= oButton.Text & ";"
+                               Next
+                               aButtons.First(Function(b) b.Visible AndAlso b.Text <> sRight).Checked = True
+                               aButtons.First(Function(b) b.Text = sRight).Checked = True
+                               Return s_sScore & " " & String.Join(";", sOffered.Split(";"c).OrderBy(Function(x) x))
+                           End Function)
+                   End Sub, "Joh 11:35", "(none)", 1, Today, "Psa 23:1", "(none)", 1, Today, "Joh 3:16", "(none)", 1, Today)
+        Assert.Contains("Correct, with 1 mistake(s).", sResult)
+        Assert.EndsWith(" ;Joh 11:35;Joh 3:16;Psa 23:1", sResult)
+    End Sub
+
+    <Theory>
+    <InlineData("The LORD'S my shepherd", "THE LORD S MY SHEPHERD")>
+    <InlineData("the man's well--said word; the man", "THE MAN'S WELL SAID WORD MAN")>
+    <InlineData("'Well-said,' he said", "WELL-SAID HE SAID")>
+    Public Sub WordsSplitAtSeparatorsAndEachBlanksWhole(ByVal sText As String, ByVal sWords As String)
+        GetWordOccurrences(sText)
+        Dim asWords As New List(Of String)
+        Dim sBlanked As String = sText
+        For n As Integer = 0 To WordOccurrences.Count - 1
+            asWords.Add(WordOccurrences(n).Description)
+            sBlanked = ConvertText(sBlanked, WordOccurrences(n).Description)
+        Next
+        Assert.Equal(sWords, String.Join(" ", asWords))
+        Assert.Matches("^[^A-Za-z]*$", sBlanked)
+    End Sub
+
+End Class
