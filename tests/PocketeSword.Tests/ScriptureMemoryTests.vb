@@ -283,7 +283,7 @@ Public Class ScriptureMemoryTests
 
     <Theory>
     <InlineData("The LORD'S my shepherd", "THE LORD S MY SHEPHERD")>
-    <InlineData("the man's well--said word; the man", "THE MAN'S WELL SAID WORD MAN")>
+    <InlineData("the man; the man's well--said word", "THE MAN MAN'S WELL SAID WORD")>
     <InlineData("'Well-said,' he said", "WELL-SAID HE SAID")>
     Public Sub WordsSplitAtSeparatorsAndEachBlanksWhole(ByVal sText As String, ByVal sWords As String)
         GetWordOccurrences(sText)
