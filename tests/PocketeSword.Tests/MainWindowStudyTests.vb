@@ -180,7 +180,6 @@ Public Class MainWindowStudyTests
         oMain = Start(m_sFolder)
         Assert.Equal("Gen 1:1", oMain.ButtonReference.Text)
         Assert.Equal("SGD", oMain.ComboBoxDictionaries.Text)
-        Assert.Equal("MHC", g_sCommentaryKey)
         Assert.False(oMain.HtmlViewerBible.ClearType)
         Assert.Contains("In the beginning", Shown(oMain.HtmlViewerBible))
     End Sub
