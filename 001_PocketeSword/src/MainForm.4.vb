@@ -139,6 +139,7 @@ Partial Public Class MainForm
 
         ' Customize toolbars
         ToolBarBible.ImageList = ImageListToolbar
+        Me.ClientSize = New Size(248 * g_nResScaler, ToolBarBible.Height + 268 * g_nResScaler)
         ' Each index is a position in ImageListToolbar, so the order of the images there must
         ' match these buttons.
         ToolBarButtonPrevious.ImageIndex = 0
@@ -258,7 +259,7 @@ Partial Public Class MainForm
     ' **********************************************************************************
     Private Sub MainForm_Resize(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Resize
         On Error Resume Next
-        TabControlResources.Size = New Size(Me.ClientSize.Width, Me.ClientSize.Height)
+        TabControlResources.Bounds = New Rectangle(0, ToolBarBible.Height, Me.ClientSize.Width, Me.ClientSize.Height - ToolBarBible.Height)
         PanelBible.Width = TabControlResources.ClientSize.Width
         ' Each viewer is 2 scaled units wider and 24 scaled units shorter than its tab page. For
         ' example, a 240x268 page with a scaler of 1 gives a 242x244 viewer.
