@@ -320,7 +320,7 @@ Partial Public Class MainForm
                 End If
             End If
             TabPageBible.Text = "Bible"
-            TabControlResources.TabPages.Add(TabPageBible)
+            If Not TabControlResources.TabPages.Contains(TabPageBible) Then TabControlResources.TabPages.Add(TabPageBible)
         Else
             TabControlResources.TabPages.RemoveAt(TabControlResources.TabPages.IndexOf(TabPageBible))
         End If
