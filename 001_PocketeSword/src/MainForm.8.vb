@@ -106,7 +106,7 @@ Partial Public Class MainForm
         Select Case nResult
             Case Windows.Forms.DialogResult.OK
                 With FormResource
-                    g_sResourcePath = .TreeViewExplorer.SelectedNode.Tag
+                    g_sResourcePath = .m_nodSelected.Tag
                     Cursor.Current = Cursors.WaitCursor
                     LoadResources()
                     Cursor.Current = Cursors.Default

@@ -2,7 +2,7 @@ Public Class ResourceForm
 
     ''' <summary>
     ''' Set by FillFolderTreeView to the node whose full path equals g_sResourcePath, so the caller
-    ''' can preselect it; it stays Nothing when no folder matches.
+    ''' can preselect it; it stays Nothing when no folder matches. OK sets it to the chosen node.
     ''' </summary>
     Public m_nodSelected As TreeNode
 
@@ -75,6 +75,7 @@ Public Class ResourceForm
 
     Private Sub PictureButtonOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
+        m_nodSelected = TreeViewExplorer.SelectedNode
         FormResource.Text = ""
         FormMain.Text = "Pocket e-Sword"
         Me.DialogResult = Windows.Forms.DialogResult.OK
