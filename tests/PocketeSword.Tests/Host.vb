@@ -141,6 +141,24 @@ Public Module Host
         oTimer.Start()
     End Sub
 
+    ''' <summary>Answers the next message box (Mono's MessageBoxForm) with the button sButton, keeping its text in asTexts.</summary>
+    Public Sub AnswerMessageBox(ByVal sButton As String, Optional ByVal asTexts As List(Of String) = Nothing)
+        Dim oTimer As New Timer With {.Interval = 20}
+        AddHandler oTimer.Tick, Sub()
+                                    For Each oForm As Form In Application.OpenForms
+                                        If oForm.Visible AndAlso oForm.GetType().Name = "MessageBoxForm" Then
+                                            oTimer.Dispose()
+                                            If asTexts IsNot Nothing Then asTexts.Add(oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oForm))
+                                            For Each oControl As Control In oForm.Controls
+                                                If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = sButton Then DirectCast(oControl, Button).PerformClick()
+                                            Next
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        oTimer.Start()
+    End Sub
+
     ''' <summary>Clicks a control the way a tap does, through its protected OnClick.</summary>
     Public Sub Tap(ByVal oControl As Control)
         GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, New Object() {EventArgs.Empty})

@@ -41,22 +41,6 @@ Public Class MainWindowReadingTests
                                    End Sub)
     End Sub
 
-    ''' <summary>Closes the next message box that shows and keeps its text in asText.</summary>
-    Private Shared Sub AnswerMessageBox(ByVal asText As List(Of String))
-        Dim oTimer As New Timer With {.Interval = 20}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If oForm.Visible AndAlso oForm.GetType().Name = "MessageBoxForm" Then
-                                            oTimer.Dispose()
-                                            asText.Add(oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oForm))
-                                            oForm.Close()
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-    End Sub
-
     Private Shared Function Links(ByVal oViewer As HTMLViewer) As List(Of String)
         Dim asNames As New List(Of String)
         For Each oMark As Object In GetType(HTMLViewer).GetField("links", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oViewer)
@@ -71,7 +55,7 @@ Public Class MainWindowReadingTests
         Try
             MakeModules(sModules)
             Dim asMessages As New List(Of String)
-            AnswerMessageBox(asMessages)
+            AnswerMessageBox("OK", asMessages)
             ChooseInResourceLocation(sModules)
             Dim sFolder As String = NewFolder()
             Dim oMain As MainForm = Start(sFolder)

@@ -12,22 +12,6 @@ Friend Module DayPicking
         oMouseDown.Invoke(oPicker, New Object() {oArrow})
     End Sub
 
-    ''' <summary>Presses the button sButton of Mono's message box (a Form named MessageBoxForm) once it shows, noting its text in asTexts.</summary>
-    Public Sub AnswerMessageBox(ByVal sButton As String, Optional ByVal asTexts As List(Of String) = Nothing)
-        WhenShown(Of Form)(Sub(oAny)
-                               For Each oForm As Form In Application.OpenForms
-                                   If oForm.GetType().Name = "MessageBoxForm" Then
-                                       If asTexts IsNot Nothing Then asTexts.Add(oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oForm))
-                                       For Each oControl As Control In oForm.Controls
-                                           If oControl.Text.Replace("&", "") = sButton Then DirectCast(oControl, Button).PerformClick()
-                                       Next
-                                       Return
-                                   End If
-                               Next
-                               AnswerMessageBox(sButton, asTexts)
-                           End Sub)
-    End Sub
-
 End Module
 
 Public Class PrayerRequestTests

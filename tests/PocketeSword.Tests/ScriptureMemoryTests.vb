@@ -37,37 +37,16 @@ Public Class ScriptureMemoryTests
         If oError IsNot Nothing Then Throw New Exception("In MemorizeForm", oError)
     End Sub
 
-    ''' <summary>Runs act on the message box's strings once it shows, then closes it with nResult.</summary>
-    Private Shared Sub WhenMessage(ByVal act As Action(Of String), Optional ByVal nResult As DialogResult = DialogResult.OK)
-        Dim oTimer As New Timer With {.Interval = 20}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If oForm.GetType().Name.Contains("MessageBox") AndAlso oForm.Visible Then
-                                            oTimer.Stop()
-                                            oTimer.Dispose()
-                                            Dim sText As String = ""
-                                            For Each oField As FieldInfo In oForm.GetType().GetFields(BindingFlags.NonPublic Or BindingFlags.Instance)
-                                                If oField.FieldType Is GetType(String) Then sText &= CStr(oField.GetValue(oForm)) & "|"
-                                            Next
-                                            act(sText)
-                                            oForm.DialogResult = nResult
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-    End Sub
-
-    ''' <summary>The last score message shown, or Nothing.</summary>
-    Private Shared s_sScore As String
+    ''' <summary>The score messages shown.</summary>
+    Private Shared s_asScore As New List(Of String)
 
     ''' <summary>Opens a test dialog with its button and runs act inside it, with every score message
-    ''' answered into s_sScore; the dialog is then closed with its OK.</summary>
+    ''' answered into s_asScore; the dialog is then closed with its OK.</summary>
     Private Shared Function RunTest(Of T As Form)(ByVal oButton As Button, ByVal act As Func(Of T, String)) As String
         Dim sResult As String = Nothing
         WhenShown(Of T)(Sub(d)
-                            s_sScore = Nothing
-                            WhenMessage(Sub(s) s_sScore = s)
+                            s_asScore.Clear()
+                            AnswerMessageBox("OK", s_asScore)
                             Try
                                 sResult = act(d)
                             Catch ex As Exception
@@ -94,7 +73,7 @@ Public Class ScriptureMemoryTests
 
     <Fact>
     Public Sub MemoryFormAddsEditsAndDeletesAVerse()
-        Dim sPreview As String = "", sEditPreview As String = "", sAsk As String = "", aLists As New List(Of String)
+        Dim sPreview As String = "", sEditPreview As String = "", asAsk As New List(Of String), aLists As New List(Of String)
         InMemorize(Sub(f)
                        WhenShown(Of MemoryForm)(Sub(m)
                                                     m.TextBoxVerse.Text = "John 11:35"
@@ -116,7 +95,7 @@ Public Class ScriptureMemoryTests
                        aLists.Add(Listed(f))
                        WhenShown(Of MemoryForm)(Sub(m)
                                                     m.TextBoxVerse.Text = ""
-                                                    WhenMessage(Sub(s) sAsk = s, DialogResult.Yes)
+                                                    AnswerMessageBox("Yes", asAsk)
                                                     Tap(PictureButtons(m)(1))
                                                 End Sub)
                        f.ButtonEdit.PerformClick()
@@ -125,7 +104,7 @@ Public Class ScriptureMemoryTests
         Assert.Contains("Jesus wept.", sPreview)
         Assert.Contains("Faith", sPreview)
         Assert.Contains("Jesus wept.", sEditPreview)
-        Assert.Contains("delete", sAsk)
+        Assert.Contains("delete", asAsk(0))
         Assert.Equal({"Faith Joh 11:35 KJV;", "Hope Psa 23:1 KJV;", ""}, aLists.ToArray())
     End Sub
 
@@ -201,7 +180,7 @@ Public Class ScriptureMemoryTests
                            Function(b)
                                Dim aButtons() As RadioButton = {b.RadioButtonBlanks1, b.RadioButtonBlanks2, b.RadioButtonBlanks3, b.RadioButtonBlanks4, b.RadioButtonBlanks5, b.RadioButtonBlanks6}
                                Dim nSteps As Integer = 0
-                               While s_sScore Is Nothing AndAlso nSteps < 12
+                               While s_asScore.Count = 0 AndAlso nSteps < 12
                                    Dim nLength As Integer = BlankLength(b.HtmlViewerBlanks)
                                    Dim bRight As Boolean = nSteps >= nWrong
                                    For Each oButton As RadioButton In aButtons
@@ -212,7 +191,7 @@ Public Class ScriptureMemoryTests
                                    Next
                                    nSteps += 1
                                End While
-                               Return s_sScore & BlankLength(b.HtmlViewerBlanks)
+                               Return String.Concat(s_asScore) & BlankLength(b.HtmlViewerBlanks)
                            End Function)
                    End Sub, sReference, "(none)", 1, Today)
         Assert.Contains(sScore, sResult)
@@ -229,7 +208,7 @@ Public Class ScriptureMemoryTests
                                For Each sLetter As String In {"X", "T", "L", "S", "M", "S"}
                                    ClickLink(l.HtmlViewerLink, sLetter)
                                Next
-                               Return s_sScore
+                               Return String.Concat(s_asScore)
                            End Function)
                    End Sub, "Psa 23:1", "Hope", 1, Today)
         Assert.DoesNotContain("LORD", sFirst)
@@ -252,7 +231,7 @@ Public Class ScriptureMemoryTests
                                    Next
                                    If sShown Is Nothing Then sShown = Shown(p.HtmlViewerPosition)
                                Next
-                               Return s_sScore
+                               Return String.Concat(s_asScore)
                            End Function)
                    End Sub, "Joh 11:35", "(none)", 1, Today)
         Assert.Contains(ChrW(&H1E) & "_____ " & ChrW(&H1E) & "____.", sShown)
@@ -274,7 +253,7 @@ Public Class ScriptureMemoryTests
                                Next
                                aButtons.First(Function(b) b.Visible AndAlso b.Text <> sRight).Checked = True
                                aButtons.First(Function(b) b.Text = sRight).Checked = True
-                               Return s_sScore & " " & String.Join(";", sOffered.Split(";"c).OrderBy(Function(x) x))
+                               Return String.Concat(s_asScore) & " " & String.Join(";", sOffered.Split(";"c).OrderBy(Function(x) x))
                            End Function)
                    End Sub, "Joh 11:35", "(none)", 1, Today, "Psa 23:1", "(none)", 1, Today, "Joh 3:16", "(none)", 1, Today)
         Assert.Contains("Correct, with 1 mistake(s).", sResult)

@@ -15,23 +15,6 @@ Public Class StudyToolTests
         Return Start(sFolder)
     End Function
 
-    ''' <summary>Answers the next message box with the button whose text is sButton.</summary>
-    Private Sub AnswerMessageBox(ByVal sButton As String)
-        Dim oTimer As New Timer With {.Interval = 20}
-        AddHandler oTimer.Tick, Sub()
-                                    For Each oForm As Form In Application.OpenForms
-                                        If oForm.GetType().Name = "MessageBoxForm" AndAlso oForm.Visible Then
-                                            oTimer.Dispose()
-                                            For Each oControl As Control In oForm.Controls
-                                                If TypeOf oControl Is Button AndAlso oControl.Text = sButton Then DirectCast(oControl, Button).PerformClick()
-                                            Next
-                                            Exit For
-                                        End If
-                                    Next
-                                End Sub
-        oTimer.Start()
-    End Sub
-
     <Fact>
     Public Sub SearchFindsVersesPreviewsThemViewsAllAndGoesToTheChosenOne()
         Dim oMain As MainForm = StartOnBible()
