@@ -45,10 +45,6 @@ Namespace System.Data.SqlServerCe
     Public Enum DbSeekOptions
         FirstEqual = 1
         LastEqual = 2
-        AfterEqual = 3
-        After = 4
-        BeforeEqual = 5
-        Before = 6
     End Enum
 
     ''' <summary>One error of a SqlCeException.</summary>
@@ -177,7 +173,7 @@ Namespace System.Data.SqlServerCe
             Return value
         End Function
 
-        ''' <summary>Orders two values as SQLite does (NULL, numbers, text, blobs), text without regard
+        ''' <summary>Orders two values as SQLite does (NULL, numbers, text), text without regard
         ''' to the case of ASCII letters (SQLite's NOCASE).</summary>
         Friend Shared Function CompareValues(a As Object, b As Object) As Integer
             Dim ra = Rank(a), rb = Rank(b)
@@ -188,12 +184,6 @@ Namespace System.Data.SqlServerCe
                 Case 1
                     If IsIntegral(a) AndAlso IsIntegral(b) Then Return Convert.ToInt64(a).CompareTo(Convert.ToInt64(b))
                     Return Convert.ToDouble(a).CompareTo(Convert.ToDouble(b))
-                Case 3
-                    Dim x = DirectCast(a, Byte()), y = DirectCast(b, Byte())
-                    For i = 0 To Math.Min(x.Length, y.Length) - 1
-                        If x(i) <> y(i) Then Return x(i).CompareTo(y(i))
-                    Next
-                    Return x.Length.CompareTo(y.Length)
                 Case Else
                     Return String.CompareOrdinal(FoldAscii(a.ToString()), FoldAscii(b.ToString()))
             End Select
@@ -201,8 +191,6 @@ Namespace System.Data.SqlServerCe
 
         Private Shared Function Rank(v As Object) As Integer
             If v Is Nothing OrElse TypeOf v Is DBNull Then Return 0
-            If TypeOf v Is Byte() Then Return 3
-            If TypeOf v Is String OrElse TypeOf v Is Char Then Return 2
             If IsIntegral(v) OrElse TypeOf v Is Double OrElse TypeOf v Is Single OrElse TypeOf v Is Decimal Then Return 1
             Return 2
         End Function
@@ -622,9 +610,7 @@ Namespace System.Data.SqlServerCe
 
         ''' <summary>Places the reader so that the next Read returns the row the option asks for
         ''' (FirstEqual: the first row whose leading index columns equal the keys; LastEqual: the
-        ''' last such row; AfterEqual/After/BeforeEqual/Before: the first row at or after / after,
-        ''' or the last row at or before / before, the keys). Throws SqlCeException when there is
-        ''' no such row.</summary>
+        ''' last such row). Throws SqlCeException when there is no such row.</summary>
         Public Function Seek(seekOptions As DbSeekOptions, index As Object()) As Boolean
             If _closed Then Throw CeShared.Fail("The data reader is closed.", CeShared.NativeNoData)
             If _keyOrdinals Is Nothing Then
@@ -636,19 +622,9 @@ Namespace System.Data.SqlServerCe
             End If
             Dim found = -1
             For i = 0 To _rows.Count - 1
-                Dim c = CompareKey(_rows(i), key)
-                Dim hit As Boolean
-                Select Case seekOptions
-                    Case DbSeekOptions.FirstEqual, DbSeekOptions.LastEqual : hit = (c = 0)
-                    Case DbSeekOptions.AfterEqual : hit = (c >= 0)
-                    Case DbSeekOptions.After : hit = (c > 0)
-                    Case DbSeekOptions.BeforeEqual : hit = (c <= 0)
-                    Case DbSeekOptions.Before : hit = (c < 0)
-                End Select
-                If hit Then
+                If CompareKey(_rows(i), key) = 0 Then
                     found = i
-                    If seekOptions = DbSeekOptions.FirstEqual OrElse seekOptions = DbSeekOptions.AfterEqual OrElse
-                       seekOptions = DbSeekOptions.After Then Exit For
+                    If seekOptions = DbSeekOptions.FirstEqual Then Exit For
                 End If
             Next
             If found < 0 Then
