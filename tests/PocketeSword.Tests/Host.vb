@@ -159,9 +159,14 @@ Public Module Host
         oTimer.Start()
     End Sub
 
+    ''' <summary>Raises a control's event the way Windows Forms does, through its protected method sMethod (OnClick, OnMouseUp, ...).</summary>
+    Public Sub Raise(ByVal oControl As Object, ByVal sMethod As String, Optional ByVal e As EventArgs = Nothing)
+        oControl.GetType().GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, New Object() {If(e, EventArgs.Empty)})
+    End Sub
+
     ''' <summary>Clicks a control the way a tap does, through its protected OnClick.</summary>
     Public Sub Tap(ByVal oControl As Control)
-        GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, New Object() {EventArgs.Empty})
+        Raise(oControl, "OnClick")
     End Sub
 
     ''' <summary>The PictureButtons on a form, in the order its constructor adds them.</summary>
@@ -176,7 +181,7 @@ Public Module Host
 
     ''' <summary>Presses a toolbar button, as the ToolBar raises ButtonClick for a tap.</summary>
     Public Sub Press(ByVal oButton As ToolBarButton)
-        GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oButton.Parent, New Object() {New ToolBarButtonClickEventArgs(oButton)})
+        Raise(oButton.Parent, "OnButtonClick", New ToolBarButtonClickEventArgs(oButton))
     End Sub
 
     ''' <summary>The text a viewer shows.</summary>
@@ -195,7 +200,7 @@ Public Module Host
                 oBox.ScrollToCaret()
                 Application.DoEvents()
                 Dim oPoint As Drawing.Point = oBox.GetPositionFromCharIndex(nStart)
-                GetType(Control).GetMethod("OnMouseUp", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oBox, New Object() {New MouseEventArgs(MouseButtons.Left, 1, oPoint.X + 2, oPoint.Y + 3, 0)})
+                Raise(oBox, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, oPoint.X + 2, oPoint.Y + 3, 0))
                 Return
             End If
         Next

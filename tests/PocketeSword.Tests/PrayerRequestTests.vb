@@ -1,15 +1,12 @@
-Imports System.Reflection
-
-''' <summary>What a user does on the date pickers and message boxes of jobs 20-22.</summary>
+''' <summary>What a user does on the date pickers of jobs 20 and 22.</summary>
 Friend Module DayPicking
 
     ''' <summary>Picks a day on a date picker: a tap on its arrow drops the calendar down, the day is picked and another tap closes it.</summary>
     Public Sub PickDate(ByVal oPicker As DateTimePicker, ByVal dateValue As Date)
         Dim oArrow As New MouseEventArgs(MouseButtons.Left, 1, oPicker.Width - 4, oPicker.Height \ 2, 0)
-        Dim oMouseDown As MethodInfo = GetType(Control).GetMethod("OnMouseDown", BindingFlags.NonPublic Or BindingFlags.Instance)
-        oMouseDown.Invoke(oPicker, New Object() {oArrow})
+        Raise(oPicker, "OnMouseDown", oArrow)
         oPicker.Value = dateValue
-        oMouseDown.Invoke(oPicker, New Object() {oArrow})
+        Raise(oPicker, "OnMouseDown", oArrow)
     End Sub
 
 End Module

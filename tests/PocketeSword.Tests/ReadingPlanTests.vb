@@ -6,7 +6,7 @@ Public Class ReadingPlanTests
     ''' <summary>Checks or unchecks a node of the wizard's tree as a tap on its box does.</summary>
     Private Sub TapNode(ByVal oNode As TreeNode, ByVal bChecked As Boolean)
         oNode.Checked = bChecked
-        GetType(TreeView).GetMethod("OnAfterCheck", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oNode.TreeView, New Object() {New TreeViewEventArgs(oNode, TreeViewAction.ByMouse)})
+        Raise(oNode.TreeView, "OnAfterCheck", New TreeViewEventArgs(oNode, TreeViewAction.ByMouse))
     End Sub
 
     ''' <summary>Opens Bible Reading, builds the plan "Plan" with the wizard as choose sets it, runs act on the reading form and closes it.</summary>

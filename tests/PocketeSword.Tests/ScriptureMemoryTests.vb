@@ -1,4 +1,3 @@
-Imports System.Reflection
 Imports Lantaro.Windows.Forms
 
 ''' <summary>Job 23, Scripture Memory: MemorizeForm, MemoryForm, Review and the four tests.</summary>
@@ -57,10 +56,6 @@ Public Class ScriptureMemoryTests
         oButton.PerformClick()
         Return sResult
     End Function
-
-    Private Shared Sub Raise(ByVal oControl As Control, ByVal sMethod As String)
-        oControl.GetType().GetMethod(sMethod, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oControl, New Object() {EventArgs.Empty})
-    End Sub
 
     ''' <summary>The verses MemorizeForm lists: category, reference and Bible of each.</summary>
     Private Shared Function Listed(ByVal f As MemorizeForm) As String

@@ -33,7 +33,7 @@ Public Class InputPanelTests
         Start(sFolder)
         Dim oForm As New VerseNoteForm
         oForm.Show()
-        GetType(Control).GetMethod("OnGotFocus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oForm.TextBoxVerseNote, New Object() {EventArgs.Empty})
+        Raise(oForm.TextBoxVerseNote, "OnGotFocus")
         Assert.True(g_bEnableSIP)
         Assert.Equal(oForm.ClientSize.Height - 112 * g_nResScaler, oForm.TextBoxVerseNote.Height)
         oForm.Close()
