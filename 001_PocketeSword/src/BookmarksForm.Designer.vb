@@ -65,16 +65,20 @@ Partial Public Class BookmarksForm
 		'ButtonDelete
 		'
 		Me.ButtonDelete.Bounds = New System.Drawing.Rectangle(4 * g_nResScaler, 272 * g_nResScaler, 52 * g_nResScaler, 20 * g_nResScaler)
+		' Mono draws a label only where a whole line fits inside the button less 4 units a side: the padding makes that room.
+		Me.ButtonDelete.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
 		Me.ButtonDelete.Text = "Delete"
 		'
 		'ButtonReset
 		'
 		Me.ButtonReset.Bounds = New System.Drawing.Rectangle(60 * g_nResScaler, 272 * g_nResScaler, 52 * g_nResScaler, 20 * g_nResScaler)
+		Me.ButtonReset.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
 		Me.ButtonReset.Text = "Reset"
 		'
 		'ButtonAdd
 		'
 		Me.ButtonAdd.Bounds = New System.Drawing.Rectangle(120 * g_nResScaler, 272 * g_nResScaler, 116 * g_nResScaler, 20 * g_nResScaler)
+		Me.ButtonAdd.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
 		Me.ButtonAdd.Text = "Add"
 		'
 		'BookmarksForm

@@ -117,7 +117,7 @@ Partial Public Class BookmarksForm
 
 	End Sub
 
-	Private Sub BookmarksForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+	Private Sub BookmarksForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize, MyBase.Load
 
 		On Error Resume Next
 

@@ -265,6 +265,8 @@ Partial Public Class MainForm
         'ButtonReference
         '
         Me.ButtonReference.Bounds = New System.Drawing.Rectangle(128 * g_nResScaler, 2 * g_nResScaler, 88 * g_nResScaler, 20 * g_nResScaler)
+        ' Mono draws a label only where a whole line fits inside the button less 4 units a side: the padding makes that room.
+        Me.ButtonReference.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         '
         'HtmlViewerBible
         '

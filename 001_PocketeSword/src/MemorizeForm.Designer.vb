@@ -54,12 +54,15 @@ Partial Public Class MemorizeForm
         '
         Me.ButtonAdd.Parent = Me
         Me.ButtonAdd.Bounds = New System.Drawing.Rectangle(4 * g_nResScaler, 28 * g_nResScaler, 48 * g_nResScaler, 20 * g_nResScaler)
+        ' Mono draws a label only where a whole line fits inside the button less 4 units a side: the padding makes that room.
+        Me.ButtonAdd.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonAdd.Text = "Add"
         '
         'ButtonEdit
         '
         Me.ButtonEdit.Parent = Me
         Me.ButtonEdit.Bounds = New System.Drawing.Rectangle(56 * g_nResScaler, 28 * g_nResScaler, 48 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonEdit.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonEdit.Text = "Edit"
         '
         'ListViewMemorize
@@ -103,30 +106,35 @@ Partial Public Class MemorizeForm
         '
         Me.ButtonReview.Parent = PanelMemorize
         Me.ButtonReview.Bounds = New Rectangle(0, 0, 232 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonReview.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonReview.Text = "Review Memory Test Verses"
         '
         'ButtonReference
         '
         Me.ButtonReference.Parent = PanelMemorize
         Me.ButtonReference.Bounds = New Rectangle(0, 24 * g_nResScaler, 232 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonReference.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonReference.Text = "Associate Reference Test"
         '
         'ButtonBlanks
         '
         Me.ButtonBlanks.Parent = PanelMemorize
         Me.ButtonBlanks.Bounds = New Rectangle(0, 48 * g_nResScaler, 232 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonBlanks.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonBlanks.Text = "Fill In The Blanks Test"
         '
         'ButtonPosition
         '
         Me.ButtonPosition.Parent = PanelMemorize
         Me.ButtonPosition.Bounds = New Rectangle(0, 72 * g_nResScaler, 232 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonPosition.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonPosition.Text = "Word Position Test"
         '
         'ButtonLetter
         '
         Me.ButtonLetter.Parent = PanelMemorize
         Me.ButtonLetter.Bounds = New Rectangle(0, 96 * g_nResScaler, 232 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonLetter.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonLetter.Text = "First Letter Test"
         '
         'MemorizeForm

@@ -29,8 +29,11 @@ Partial Class PrayerForm
         Me.LabelPrayer.Bounds = New Rectangle(4 * g_nResScaler, 4 * g_nResScaler, 192 * g_nResScaler, 20 * g_nResScaler)
         Me.LabelPrayer.Text = "Prayer Requests"
         Me.ButtonAdd.Bounds = New Rectangle(4 * g_nResScaler, 28 * g_nResScaler, 48 * g_nResScaler, 20 * g_nResScaler)
+        ' Mono draws a label only where a whole line fits inside the button less 4 units a side: the padding makes that room.
+        Me.ButtonAdd.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonAdd.Text = "Add"
         Me.ButtonEdit.Bounds = New Rectangle(56 * g_nResScaler, 28 * g_nResScaler, 48 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonEdit.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonEdit.Text = "Edit"
         Me.ListBoxPrayer.Bounds = New Rectangle(4 * g_nResScaler, 52 * g_nResScaler, 232 * g_nResScaler, 76 * g_nResScaler)
         Me.TextBoxPrayer.Multiline = True

@@ -44,11 +44,14 @@ Partial Class ReviewForm
         'ButtonPrevious
         '
         Me.ButtonPrevious.Bounds = New System.Drawing.Rectangle(4 * g_nResScaler, 272 * g_nResScaler, 114 * g_nResScaler, 20 * g_nResScaler)
+        ' Mono draws a label only where a whole line fits inside the button less 4 units a side: the padding makes that room.
+        Me.ButtonPrevious.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonPrevious.Text = "Previous"
         '
         'ButtonNext
         '
         Me.ButtonNext.Bounds = New System.Drawing.Rectangle(122 * g_nResScaler, 272 * g_nResScaler, 114 * g_nResScaler, 20 * g_nResScaler)
+        Me.ButtonNext.Padding = New System.Windows.Forms.Padding(0, -2, 0, -2)
         Me.ButtonNext.Text = "Next"
         '
         'ReviewForm

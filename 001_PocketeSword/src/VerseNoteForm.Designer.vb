@@ -112,6 +112,7 @@ Partial Public Class VerseNoteForm
         '
         'ToolBarNote
         '
+        Me.ToolBarNote.Dock = System.Windows.Forms.DockStyle.Bottom
         Me.ToolBarNote.Buttons.Add(Me.ToolBarButtonParagraph)
         Me.ToolBarNote.Buttons.Add(Me.ToolBarButtonReturn)
         Me.ToolBarNote.Buttons.Add(Me.ToolBarButtonSep1)

@@ -98,12 +98,12 @@ Partial Public Class VerseNoteForm
         On Error Resume Next
 
         If Me.InputPanel1.Enabled = True Then
-            ' The extra 80 units leave room for the input panel. At scale 1 with height 293 the
-            ' box is 181 high with the panel and 261 without, ending 4 units above the bottom
-            ' since its top is 28.
-            Me.TextBoxVerseNote.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - 112 * g_nResScaler)
+            ' The extra 80 units leave room for the input panel. At scale 1 with height 293 above
+            ' the toolbar docked at the bottom, the box is 181 high with the panel and 261
+            ' without, ending 4 units above the toolbar since its top is 28.
+            Me.TextBoxVerseNote.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - Me.ToolBarNote.Height - 112 * g_nResScaler)
         Else
-            Me.TextBoxVerseNote.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - 32 * g_nResScaler)
+            Me.TextBoxVerseNote.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - Me.ToolBarNote.Height - 32 * g_nResScaler)
         End If
     End Sub
 
@@ -126,9 +126,9 @@ Partial Public Class VerseNoteForm
 
         ' The same heights as in VerseNoteForm_Resize, so both places must change together.
         If Me.InputPanel1.Enabled = True Then
-            Me.TextBoxVerseNote.Height = Me.ClientSize.Height - 112 * g_nResScaler
+            Me.TextBoxVerseNote.Height = Me.ClientSize.Height - Me.ToolBarNote.Height - 112 * g_nResScaler
         Else
-            Me.TextBoxVerseNote.Height = Me.ClientSize.Height - 32 * g_nResScaler
+            Me.TextBoxVerseNote.Height = Me.ClientSize.Height - Me.ToolBarNote.Height - 32 * g_nResScaler
         End If
 
         ' The panel state is kept in g_bEnableSIP for use outside this form.

@@ -169,6 +169,22 @@ Public Module Host
         Raise(oControl, "OnClick")
     End Sub
 
+    ''' <summary>Taps the control found at oControl's centre on its form, once that point is inside the
+    ''' form's client area and the control found there is oControl itself, uncovered.</summary>
+    Public Sub TapWhereShown(ByVal oControl As Control)
+        Dim oFound As Control = oControl.FindForm()
+        Dim oPoint As Drawing.Point = oFound.PointToClient(oControl.PointToScreen(New Drawing.Point(oControl.Width \ 2, oControl.Height \ 2)))
+        Assert.True(oFound.ClientRectangle.Contains(oPoint), oControl.Text & " lies outside the client area")
+        Dim oChild As Control = oFound.GetChildAtPoint(oPoint, GetChildAtPointSkip.Invisible)
+        Do While oChild IsNot Nothing AndAlso oFound IsNot oControl
+            oPoint = oChild.PointToClient(oFound.PointToScreen(oPoint))
+            oFound = oChild
+            oChild = oFound.GetChildAtPoint(oPoint, GetChildAtPointSkip.Invisible)
+        Loop
+        Assert.Same(oControl, oFound)
+        Tap(oControl)
+    End Sub
+
     ''' <summary>The PictureButtons on a form, in the order its constructor adds them.</summary>
     Public Function PictureButtons(ByVal oForm As Control) As List(Of PictureButton)
         Dim aButtons As New List(Of PictureButton)

@@ -35,8 +35,48 @@ Public Class InputPanelTests
         oForm.Show()
         Raise(oForm.TextBoxVerseNote, "OnGotFocus")
         Assert.True(g_bEnableSIP)
-        Assert.Equal(oForm.ClientSize.Height - 112 * g_nResScaler, oForm.TextBoxVerseNote.Height)
+        Assert.Equal(oForm.ClientSize.Height - oForm.ToolBarNote.Height - 112 * g_nResScaler, oForm.TextBoxVerseNote.Height)
         oForm.Close()
+        [Stop]()
+    End Sub
+
+End Class
+
+Public Class ButtonLabelTests
+
+    ''' <summary>The share of dark pixels inside the button less 4 units a side, as it draws itself.</summary>
+    Private Shared Function Ink(ByVal oButton As Button) As Double
+        Using oBitmap As New Drawing.Bitmap(oButton.Width, oButton.Height)
+            oButton.DrawToBitmap(oBitmap, New Drawing.Rectangle(0, 0, oButton.Width, oButton.Height))
+            Dim nDark As Integer = 0
+            For x As Integer = 4 To oButton.Width - 5
+                For y As Integer = 4 To oButton.Height - 5
+                    If oBitmap.GetPixel(x, y).GetBrightness() < 0.5 Then nDark += 1
+                Next
+            Next
+            Return nDark / ((oButton.Width - 8) * (oButton.Height - 8))
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub TwentyUnitButtonsDrawTheirLabels()
+        Dim sFolder As String = NewFolder()
+        MakeBible(sFolder, "KJV", True, True, 43, 3, 16, "For God so loved the world")
+        Dim oMain As MainForm = Start(sFolder)
+        Dim aButtons As New List(Of Button) From {oMain.ButtonReference}
+        Dim aForms As Form() = {New BookmarksForm, New MemorizeForm, New ReviewForm, New PrayerForm}
+        For Each oForm As Form In aForms
+            oForm.Show()
+            aButtons.AddRange(oForm.Controls.OfType(Of Button))
+            aButtons.AddRange(oForm.Controls.OfType(Of Panel).SelectMany(Function(o) o.Controls.OfType(Of Button)))
+        Next
+        Assert.Equal(15, aButtons.Count)
+        For Each oButton As Button In aButtons
+            Assert.True(Ink(oButton) > 0.02, oButton.Text)
+        Next
+        For Each oForm As Form In aForms
+            oForm.Close()
+        Next
         [Stop]()
     End Sub
 

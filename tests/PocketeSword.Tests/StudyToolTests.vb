@@ -88,7 +88,7 @@ Public Class StudyToolTests
     <Fact>
     Public Sub BookmarksAddCollectionsAndReferencesGoResetAndDeleteCollections()
         Dim oMain As MainForm = StartOnBible()
-        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        WhenShown(Of BookmarksForm)(Sub(f) TapWhereShown(f.ButtonAdd))
         Press(oMain.ToolBarButtonBookmarks)
         Tap(PictureButtons(oMain.PanelBible)(1))
         Assert.Equal("Joh 4:1", g_sCurrentReference)
@@ -102,7 +102,7 @@ Public Class StudyToolTests
                                         f.ComboBoxCollections.SelectedIndex = 0
                                         asSeen.Add(f.ListViewBookmarks.Items(0).Text)
                                         f.ListViewBookmarks.Items(0).Selected = True
-                                        Tap(aButtons(1))
+                                        TapWhereShown(aButtons(1))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
         Assert.Equal("Joh 3:16", g_sCurrentReference)
@@ -112,9 +112,9 @@ Public Class StudyToolTests
                                         Tap(PictureButtons(f)(2))
                                         asSeen.Add(f.ComboBoxCollections.Items.Count & f.ComboBoxCollections.Text & f.ListViewBookmarks.Items.Count)
                                         AnswerMessageBox("Yes")
-                                        f.ButtonReset.PerformClick()
+                                        TapWhereShown(f.ButtonReset)
                                         asSeen.Add(f.ListViewBookmarks.Items.Count)
-                                        Tap(PictureButtons(f)(0))
+                                        TapWhereShown(PictureButtons(f)(0))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
         Assert.Equal({"Study0", "Joh 3:16", "1Default1", "0"}, asSeen)
@@ -125,15 +125,15 @@ Public Class StudyToolTests
     Public Sub DeletingABookmarkJustAddedDeletesThatOne()
         Dim sFolder As String = Nothing
         Dim oMain As MainForm = StartOnBible(sFolder)
-        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        WhenShown(Of BookmarksForm)(Sub(f) TapWhereShown(f.ButtonAdd))
         Press(oMain.ToolBarButtonBookmarks)
         Tap(PictureButtons(oMain.PanelBible)(1))
-        WhenShown(Of BookmarksForm)(Sub(f) f.ButtonAdd.PerformClick())
+        WhenShown(Of BookmarksForm)(Sub(f) TapWhereShown(f.ButtonAdd))
         Press(oMain.ToolBarButtonBookmarks)
         WhenShown(Of BookmarksForm)(Sub(f)
                                         f.ListViewBookmarks.Items(1).Selected = True
-                                        f.ButtonDelete.PerformClick()
-                                        Tap(PictureButtons(f)(0))
+                                        TapWhereShown(f.ButtonDelete)
+                                        TapWhereShown(PictureButtons(f)(0))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
         [Stop]()
@@ -141,7 +141,7 @@ Public Class StudyToolTests
         Dim asItems As String() = Nothing
         WhenShown(Of BookmarksForm)(Sub(f)
                                         asItems = f.ListViewBookmarks.Items.Cast(Of ListViewItem).Select(Function(o) o.Text).ToArray()
-                                        Tap(PictureButtons(f)(0))
+                                        TapWhereShown(PictureButtons(f)(0))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
         Assert.Equal({"Joh 3:16"}, asItems)
@@ -183,7 +183,7 @@ Public Class StudyToolTests
                                                                         Tap(PictureButtons(p)(1))
                                                                     End Sub)
                                             Press(f.ToolBarButtonPreview)
-                                            Tap(PictureButtons(f)(1))
+                                            TapWhereShown(PictureButtons(f)(1))
                                         End Sub)
             Press(oMain.ToolBarButtonVerseNote)
             If sNote.Length > 0 Then
@@ -195,6 +195,12 @@ Public Class StudyToolTests
             End If
         Next
         Assert.Equal({"", "First note", "First <b>note</b>", "Second note", "Second note", ""}, asSeen)
+        WhenShown(Of VerseNoteForm)(Sub(f)
+                                        f.TextBoxVerseNote.Text = "Dropped"
+                                        TapWhereShown(PictureButtons(f)(0))
+                                    End Sub)
+        Press(oMain.ToolBarButtonVerseNote)
+        Assert.Null(VerseNotes("16"))
         [Stop]()
     End Sub
 
