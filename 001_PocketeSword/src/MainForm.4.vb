@@ -313,11 +313,11 @@ Partial Public Class MainForm
                 theBook = CType(.ListBoxBook.SelectedItem, BookClass)
                 If Not theBook Is Nothing Then
                     sReference = theBook.Abbreviation
-                    ' Chapter and verse are added only when they are present. For example,
+                    ' Chapter and verse are added only when they are selected. For example,
                     ' abbreviation "Jn", chapter "3" and verse "16" give "Jn 3:16". A book with no
                     ' chapter gives just the abbreviation.
-                    If .ListBoxChapter.Text.Length > 0 Then sReference = sReference & " " & .ListBoxChapter.Text
-                    If FormLookup.ListBoxVerse.Text.Length > 0 Then sReference = sReference & ":" & .ListBoxVerse.Text
+                    If .ListBoxChapter.SelectedIndex > -1 Then sReference = sReference & " " & .ListBoxChapter.Text
+                    If FormLookup.ListBoxVerse.SelectedIndex > -1 Then sReference = sReference & ":" & .ListBoxVerse.Text
                     sReference = FixReference(sReference)
                     MoveToReference(sReference, False)
                 End If

@@ -119,22 +119,31 @@ Public Class MainWindowReadingTests
         End Try
     End Sub
 
+    ''' <summary>Opens Lookup with the reference button, picks the book and those of chapter and verse given, and presses OK.</summary>
+    Private Shared Function LookUp(ByVal oMain As MainForm, ByVal sBook As String, ByVal ParamArray asNumbers() As String) As String
+        Dim sShown As String = Nothing
+        WhenShown(Of LookupForm)(Sub(f)
+                                     sShown = f.ListBoxBook.Text
+                                     f.ListBoxBook.Text = sBook
+                                     If asNumbers.Length > 0 Then f.ListBoxChapter.Text = asNumbers(0)
+                                     If asNumbers.Length > 1 Then f.ListBoxVerse.Text = asNumbers(1)
+                                     Tap(PictureButtons(f)(1))
+                                 End Sub)
+        oMain.ButtonReference.PerformClick()
+        Return sShown
+    End Function
+
     <Fact>
     Public Sub TheReferenceButtonGoesToTheBookChapterAndVerseChosenInLookup()
         Dim oMain As MainForm = StartOnKJV()
         Try
-            Dim sBook As String = Nothing
-            WhenShown(Of LookupForm)(Sub(f)
-                                         sBook = f.ListBoxBook.Text
-                                         f.ListBoxBook.Text = "Genesis"
-                                         f.ListBoxChapter.Text = "1"
-                                         f.ListBoxVerse.Text = "2"
-                                         Tap(PictureButtons(f)(1))
-                                     End Sub)
-            oMain.ButtonReference.PerformClick()
-            Assert.Equal("John", sBook)
+            Assert.Equal("John", LookUp(oMain, "Genesis", "1", "2"))
             Assert.Equal("Gen 1:2", oMain.ButtonReference.Text)
             Assert.Contains("2  And the earth", Shown(oMain.HtmlViewerBible))
+            LookUp(oMain, "John", "4")
+            Assert.Equal("Joh 4:1", oMain.ButtonReference.Text)
+            LookUp(oMain, "Genesis")
+            Assert.Equal("Gen 1:1", oMain.ButtonReference.Text)
         Finally
             [Stop]()
         End Try
