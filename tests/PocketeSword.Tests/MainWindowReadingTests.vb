@@ -182,7 +182,29 @@ Public Class MainWindowReadingTests
             Assert.DoesNotContain("ASV", Shown(oMain.HtmlViewerBible))
             Assert.Contains("(KJV)", Shown(oMain.HtmlViewerBible))
             oMain.ComboBoxBibles.Text = "Parallel"
-            Assert.Contains("17  For God sent not" & vbTab & "17  ASV sent", Shown(oMain.HtmlViewerBible))
+            Assert.Contains("17  For God sent not" & vbLf & "17  ASV sent", Shown(oMain.HtmlViewerBible))
+        Finally
+            [Stop]()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ParallelViewShowsEveryVerseOfEachBibleInFull()
+        Dim sFolder As String = NewFolder()
+        Dim sMore As String = ", that whosoever believeth in him should not perish, but have everlasting life."
+        MakeBible(sFolder, "KJV", True, True, 43, 3, 16, "For God so loved the world" & sMore, 43, 3, 17, "For God sent not his Son" & sMore, 43, 3, 18, "He that believeth" & sMore)
+        MakeBible(sFolder, "ASV", True, True, 43, 3, 16, "ASV loved" & sMore, 43, 3, 17, "ASV sent" & sMore, 43, 3, 18, "ASV believeth" & sMore)
+        Dim oMain As MainForm = Start(sFolder)
+        Try
+            g_sParallel1 = "KJV" : g_sParallel2 = "ASV" : g_sParallel3 = "(None)"
+            oMain.ComboBoxBibles.Text = "Parallel"
+            Application.DoEvents()
+            Dim oBox As RichTextBox = oMain.HtmlViewerBible.Controls(0)
+            Assert.Contains("18  He that believeth" & sMore & vbLf & "18  ASV believeth" & sMore, oBox.Text)
+            For n As Integer = 0 To oBox.TextLength - 1
+                Dim nRight As Integer = oBox.GetPositionFromCharIndex(n).X + TextRenderer.MeasureText(oBox.Text(n), oBox.Font, Drawing.Size.Empty, TextFormatFlags.NoPadding).Width
+                Assert.True(oBox.Text(n) = vbLf OrElse nRight <= oBox.ClientSize.Width - SystemInformation.VerticalScrollBarWidth, "Under the scroll bar: " & oBox.Text.Substring(0, n + 1))
+            Next
         Finally
             [Stop]()
         End Try

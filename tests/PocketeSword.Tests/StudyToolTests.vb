@@ -220,6 +220,64 @@ Public Class StudyToolTests
         oTimer.Start()
     End Sub
 
+    ''' <summary>Opens the notes sNotes (name, RTF pairs) written in a new folder in the Editor tab, the first shown.</summary>
+    Private Function OpenNotes(ByVal ParamArray asNotes() As String) As MainForm
+        Dim sFolder As String = Nothing
+        Dim oMain As MainForm = StartOnBible(sFolder)
+        For n As Integer = 0 To asNotes.Length - 1 Step 2
+            File.WriteAllText(Path.Combine(sFolder, asNotes(n) & ".rtf"), asNotes(n + 1))
+        Next
+        oMain.TabControlResources.SelectedTab = oMain.TabPageEditor
+        AnswerFileDialog(Path.Combine(sFolder, asNotes(0) & ".rtf"))
+        Tap(PictureButtons(oMain.PanelEditor)(0))
+        Return oMain
+    End Function
+
+    <Fact>
+    Public Sub EditorUndoAndRedoStepThroughTheEditsOfTheNoteShown()
+        Dim oMain As MainForm = OpenNotes("One", "{\rtf1\ansi First\par}", "Two", "{\rtf1\ansi Second\par}")
+        Dim oBox As RichTextBox = oMain.RichInkEditor.Controls(0)
+        oBox.Select(oBox.TextLength, 0)
+        For Each c As Char In " one two" & vbLf & "three"
+            oBox.SelectedText = c
+        Next
+        Dim asSeen As New List(Of String)
+        For Each oItem As MenuItem In {oMain.MenuItemEditorUndo, oMain.MenuItemEditorUndo, oMain.MenuItemEditorUndo, oMain.MenuItemEditorRedo, oMain.MenuItemEditorRedo, oMain.MenuItemEditorUndo}
+            oItem.PerformClick()
+            asSeen.Add(oBox.Text)
+        Next
+        Assert.Equal({"First one two", "First", "First", "First one two", "First one two" & vbLf & "three", "First one two"}, asSeen)
+        oMain.ComboBoxFiles.SelectedIndex = 1
+        oMain.MenuItemEditorUndo.PerformClick()
+        oMain.MenuItemEditorRedo.PerformClick()
+        Assert.Equal("Second", oBox.Text)
+        Tap(PictureButtons(oMain.PanelEditor)(1))
+        oMain.ComboBoxFiles.SelectedIndex = 0
+        oMain.ComboBoxFiles.SelectedIndex = 1
+        Assert.Equal("Second", oBox.Text)
+        [Stop]()
+    End Sub
+
+    <Fact>
+    Public Sub EditorZoomChangesOnlyWhatIsShown()
+        Dim oMain As MainForm = OpenNotes("Sizes", "{\rtf1\ansi\fs18 Nine \fs20 Ten \fs22 Eleven \fs28 Fourteen\par}")
+        Dim oBox As RichTextBox = oMain.RichInkEditor.Controls(0)
+        oMain.MenuItemEditor150.PerformClick()
+        oMain.RichInkEditor.SelectAll()
+        oBox.Select(0, 1)
+        Assert.True(oBox.SelectionFont.Size > 9)
+        Assert.Equal(9, oMain.RichInkEditor.SelectionFont.Size)
+        Tap(PictureButtons(oMain.PanelEditor)(1))
+        oMain.MenuItemEditor75.PerformClick()
+        oMain.MenuItemEditor100.PerformClick()
+        Dim sSaved As String = File.ReadAllText(g_sNoteFilename)
+        For Each sSize As String In {"\fs18 Nine", "\fs20 Ten", "\fs22 Eleven", "\fs28 Fourteen"}
+            Assert.Contains(sSize, sSaved)
+            Assert.Contains(sSize, oBox.Rtf)
+        Next
+        [Stop]()
+    End Sub
+
     <Fact>
     Public Sub EditorMakesOpensFormatsZoomsEditsAndSavesNotes()
         Dim sFolder As String = Nothing

@@ -1,10 +1,10 @@
 // A plain stand-in for the device's HTML control. On a Pocket PC this viewer hosts the Windows CE
 // HTML control (htmlview.dll) and hears its notifications through MessagePump; that renderer
 // can't be had here. In its place the document is shown as plain, readable text in a read-only
-// RichTextBox: tags dropped, entities decoded, paragraphs, line breaks, table rows and list items
-// as new lines, head, title, style and script not shown. The place of each <a href> link and
-// <a name> anchor is kept, so a click on a link's text raises HotSpotClick with its href and
-// JumpToAnchor scrolls to an anchor.
+// RichTextBox: tags dropped, entities decoded, paragraphs, line breaks, table cells and list
+// items as new lines, table rows as paragraphs, head, title, style and script not shown. The
+// place of each <a href> link and <a name> anchor is kept, so a click on a link's text raises
+// HotSpotClick with its href and JumpToAnchor scrolls to an anchor.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -314,8 +314,10 @@ namespace Lantaro.Windows.Forms
 
 		private void ApplyScrollbars()
 		{
+			// Mono's box keeps the lines it wrapped before its scroll bar showed, their ends under
+			// the bar, so a wrapped view has the bar from the start.
 			box.ScrollBars = hideScrollbar ? RichTextBoxScrollBars.None
-				: fitToWindow ? RichTextBoxScrollBars.Vertical : RichTextBoxScrollBars.Both;
+				: fitToWindow ? RichTextBoxScrollBars.ForcedVertical : RichTextBoxScrollBars.Both;
 		}
 
 		private void ApplyFont()
@@ -343,7 +345,6 @@ namespace Lantaro.Windows.Forms
 				if (i == plain.Length) break;
 				char c = plain[i];
 				if (c == '\n') rtf.Append(@"\par ");
-				else if (c == '\t') rtf.Append(@"\tab ");
 				else if (c == '\\' || c == '{' || c == '}') rtf.Append('\\').Append(c);
 				else if (c > 127) rtf.Append(@"\u").Append((int)(short)c).Append('?');
 				else rtf.Append(c);
@@ -412,21 +413,17 @@ namespace Lantaro.Windows.Forms
 					case "br":
 						Break(0);
 						break;
-					case "p": case "table": case "ul": case "ol": case "dl": case "blockquote": case "pre":
+					case "p": case "table": case "tr": case "ul": case "ol": case "dl": case "blockquote": case "pre":
 					case "h1": case "h2": case "h3": case "h4": case "h5": case "h6":
 						Break(2);
 						break;
-					case "div": case "tr": case "li": case "center": case "hr": case "dt": case "dd": case "caption":
+					case "div": case "td": case "th": case "li": case "center": case "hr": case "dt": case "dd": case "caption":
 						Break(1);
 						if (name == "li" && !close) sb.Append("\u2022 ");
 						break;
 					case "sup":
 						// Raised text, such as a Strong's number, stands apart from the word before it.
 						if (!close) space = true;
-						break;
-					case "td": case "th":
-						space = false;
-						if (!close && sb.Length > 0 && sb[sb.Length - 1] != '\n') sb.Append('\t');
 						break;
 					case "img":
 						if (attributes.TryGetValue("alt", out value) && value.Length > 0)
@@ -489,7 +486,7 @@ namespace Lantaro.Windows.Forms
 
 		private void FlushSpace()
 		{
-			if (space && sb.Length > 0 && sb[sb.Length - 1] != '\n' && sb[sb.Length - 1] != '\t')
+			if (space && sb.Length > 0 && sb[sb.Length - 1] != '\n')
 				sb.Append(' ');
 			space = false;
 		}

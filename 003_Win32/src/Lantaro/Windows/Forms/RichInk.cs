@@ -1,9 +1,11 @@
 // A plain stand-in for the Pocket PC's rich-ink note editor (the device's RichInk control): here a
 // Windows Forms RichTextBox edits the note as rich text. Ink, pen, page and voice-bar settings
 // are kept as set; there is no ink layer to apply them to. Mono's RichTextBox draws no
-// ZoomFactor, so the zoom is shown by scaling the font sizes in the box; the file and
-// SelectionFont keep the sizes at 100%.
+// ZoomFactor and keeps font sizes in whole points, so the zoom is shown by giving each size the
+// user set a size of its own in the box; the file and SelectionFont keep the sizes the user set.
+// Mono's own undo is faulty, so the editor keeps its own history of the note.
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Text.RegularExpressions;
@@ -72,11 +74,21 @@ namespace Lantaro.Windows.Forms
 		private readonly RichTextBox box = new RichTextBox();
 		private RichInkZoomLevel zoomLevel = RichInkZoomLevel.Normal;
 		private RichInkWrapMode wrapMode = RichInkWrapMode.WordWrap;
+		// Each size the box shows at this zoom (in half points, as RTF's \fs) and the size it stands for.
+		private readonly Dictionary<int, int> shown = new Dictionary<int, int>();
+		// The notes before each edit that Undo takes back, and after each that Redo puts back.
+		private readonly Stack<string> undo = new Stack<string>(), redo = new Stack<string>();
+		// The note as the last edit left it, as RTF and as text; where the run of typing that is
+		// one edit goes on, or -1; set while the control itself puts text in the box.
+		private string state = "", text = "";
+		private int typedTo = -1;
+		private bool quiet;
 
 		public RichInk()
 		{
 			box.Dock = DockStyle.Fill;
 			box.AcceptsTab = true;
+			box.TextChanged += new EventHandler(BoxTextChanged);
 			Controls.Add(box);
 		}
 
@@ -88,9 +100,9 @@ namespace Lantaro.Windows.Forms
 			set
 			{
 				if (value == zoomLevel) return;
-				int from = (int)zoomLevel;
+				string rtf = NoteRtf();
 				zoomLevel = value;
-				PutRtf(box.Rtf, from);
+				PutRtf(rtf);
 			}
 		}
 
@@ -120,7 +132,7 @@ namespace Lantaro.Windows.Forms
 		public Color SelectionColor
 		{
 			get { return box.SelectionColor; }
-			set { box.SelectionColor = value; }
+			set { Edit(delegate { box.SelectionColor = value; }); }
 		}
 
 		public Font SelectionFont
@@ -128,9 +140,9 @@ namespace Lantaro.Windows.Forms
 			get
 			{
 				Font font = box.SelectionFont;
-				return font == null ? null : new Font(font.FontFamily, font.Size * 100f / (int)zoomLevel, font.Style);
+				return font == null ? null : new Font(font.FontFamily, Unshow(HalfPoints(font)) / 2f, font.Style);
 			}
-			set { box.SelectionFont = new Font(value.FontFamily, value.Size * (int)zoomLevel / 100f, value.Style); }
+			set { Edit(delegate { box.SelectionFont = new Font(value.FontFamily, Show(HalfPoints(value)) / 2f, value.Style); }); }
 		}
 
 		#endregion
@@ -138,18 +150,23 @@ namespace Lantaro.Windows.Forms
 		#region Methods
 
 		/// <summary>
-		/// Loads the note as RTF; a file that is not RTF comes in as plain text.
+		/// Loads the note as RTF, with a history of its own; a file that is not RTF comes in as plain text.
 		/// </summary>
 		public void LoadFile(string path, RichInkStreamType type)
 		{
-			string text = File.ReadAllText(path);
-			if (text.StartsWith(@"{\rtf"))
-				PutRtf(text, 100);
+			string note = File.ReadAllText(path);
+			if (note.StartsWith(@"{\rtf"))
+				PutRtf(note);
 			else
 			{
+				quiet = true;
 				box.Select(0, 0);
-				box.Text = text;
+				box.Text = note;
+				quiet = false;
 			}
+			undo.Clear();
+			redo.Clear();
+			Keep();
 		}
 
 		/// <summary>
@@ -157,28 +174,33 @@ namespace Lantaro.Windows.Forms
 		/// </summary>
 		public void SaveFile(string path, RichInkStreamType type)
 		{
-			File.WriteAllText(path, Rescale(box.Rtf, (int)zoomLevel, 100));
+			File.WriteAllText(path, NoteRtf());
 		}
 
 		public void Clear()
 		{
-			box.Select(0, 0);
-			box.Clear();
+			Edit(delegate { box.Select(0, 0); box.Clear(); });
 		}
 
+		/// <summary>
+		/// Takes back the last edit of the note.
+		/// </summary>
 		public void Undo()
 		{
-			box.Undo();
+			Step(undo, redo);
 		}
 
+		/// <summary>
+		/// Puts back the last edit Undo took back.
+		/// </summary>
 		public void Redo()
 		{
-			box.Redo();
+			Step(redo, undo);
 		}
 
 		public void Cut()
 		{
-			box.Cut();
+			Edit(delegate { box.Cut(); });
 		}
 
 		public void Copy()
@@ -188,7 +210,7 @@ namespace Lantaro.Windows.Forms
 
 		public void Paste()
 		{
-			box.Paste();
+			Edit(delegate { box.Paste(); });
 		}
 
 		public void SelectAll()
@@ -205,40 +227,116 @@ namespace Lantaro.Windows.Forms
 		}
 
 		/// <summary>
-		/// Puts the RTF, its sizes at zoom from, in the box at the zoom, with the font new text
-		/// takes. The font goes first: setting it sets the font of all the text. The last \par is
-		/// the end of the last paragraph, not a line of its own.
+		/// A change the user made in the box is an edit of its own, unless it is one more
+		/// character typed where the last went: a run of typing is one edit, and a new line
+		/// starts the next.
 		/// </summary>
-		private void PutRtf(string rtf, int from)
+		private void BoxTextChanged(object sender, EventArgs e)
 		{
-			int start = box.SelectionStart;
-			box.Select(0, 0);
-			box.Font = new Font(Font.FontFamily, Font.Size * (int)zoomLevel / 100f, Font.Style);
-			box.Rtf = Regex.Replace(Rescale(rtf, from, (int)zoomLevel), @"\\par[\s\0]*\}[\s\0]*$", "}");
-			box.Select(Math.Min(start, box.TextLength), 0);
+			if (quiet) return;
+			string now = box.Text;
+			int at = box.SelectionStart;
+			bool typed = at > 0 && at <= now.Length && now.Length == text.Length + 1 && string.CompareOrdinal(now.Remove(at - 1, 1), text) == 0;
+			if (!typed || at - 1 != typedTo || now[at - 1] == '\n')
+			{
+				undo.Push(state);
+				redo.Clear();
+			}
+			Keep();
+			typedTo = typed ? at : -1;
 		}
 
 		/// <summary>
-		/// Takes the font sizes (\fs, in half points) of the RTF from one zoom to another.
+		/// Makes a change to the note as one edit; a change that changes nothing is none.
 		/// </summary>
-		private static string Rescale(string rtf, int from, int to)
+		private void Edit(MethodInvoker change)
 		{
-			if (from == to) return rtf;
-			return Regex.Replace(rtf, @"\\fs(\d+)", delegate(Match m)
-			{
-				int size = int.Parse(m.Groups[1].Value);
-				int near = (int)Math.Round(size * 100.0 / from), x = near;
-				// Sizes next to each other may come to the same size at a zoom below 100%: the
-				// whole point size (an even count of half points) is taken back.
-				for (int c = near - 1; c <= near + 1; c++)
-					if (c % 2 == 0 && Scale(c, from) == size) x = c;
-				return @"\fs" + Scale(x, to);
-			});
+			string before = state;
+			quiet = true;
+			try { change(); }
+			finally { quiet = false; }
+			Keep();
+			if (state == before) return;
+			undo.Push(before);
+			redo.Clear();
 		}
 
-		private static int Scale(int size, int percent)
+		private void Step(Stack<string> from, Stack<string> to)
 		{
-			return Math.Max(1, (int)Math.Round(size * percent / 100.0, MidpointRounding.AwayFromZero));
+			if (from.Count == 0) return;
+			to.Push(state);
+			PutRtf(from.Pop());
+			Keep();
+		}
+
+		/// <summary>
+		/// Takes the note as it now stands as the state the next edit starts from.
+		/// </summary>
+		private void Keep()
+		{
+			state = NoteRtf();
+			text = box.Text;
+			typedTo = -1;
+		}
+
+		/// <summary>
+		/// Puts the note's RTF in the box, each size shown at the zoom, with the font new text
+		/// takes. The font goes first: setting it sets the font of all the text. The last \par is
+		/// the end of the last paragraph, not a line of its own.
+		/// </summary>
+		private void PutRtf(string rtf)
+		{
+			int start = box.SelectionStart;
+			shown.Clear();
+			quiet = true;
+			box.Select(0, 0);
+			box.Font = new Font(Font.FontFamily, Show(HalfPoints(Font)) / 2f, Font.Style);
+			box.Rtf = Regex.Replace(Sizes(rtf, Show), @"\\par[\s\0]*\}[\s\0]*$", "}");
+			box.Select(Math.Min(start, box.TextLength), 0);
+			quiet = false;
+		}
+
+		/// <summary>
+		/// The note in the box as RTF, with the sizes the user set.
+		/// </summary>
+		private string NoteRtf()
+		{
+			return Sizes(box.Rtf, Unshow);
+		}
+
+		/// <summary>
+		/// The RTF with each font size (\fs, in half points) given by size.
+		/// </summary>
+		private static string Sizes(string rtf, Func<int, int> size)
+		{
+			return Regex.Replace(rtf, @"\\fs(\d+)", delegate(Match m) { return @"\fs" + size(int.Parse(m.Groups[1].Value)); });
+		}
+
+		private static int HalfPoints(Font font)
+		{
+			return (int)Math.Round(font.Size * 2);
+		}
+
+		/// <summary>
+		/// The size the box shows for a size of the note at this zoom: the nearest whole point,
+		/// or the next one no other size of the note is shown at.
+		/// </summary>
+		private int Show(int size)
+		{
+			if (zoomLevel == RichInkZoomLevel.Normal) return size;
+			int at = 2 * Math.Max(1, (int)Math.Round(size * (int)zoomLevel / 200.0, MidpointRounding.AwayFromZero)), known;
+			while (shown.TryGetValue(at, out known) && known != size) at += 2;
+			shown[at] = size;
+			return at;
+		}
+
+		/// <summary>
+		/// The size of the note a size the box shows stands for.
+		/// </summary>
+		private int Unshow(int at)
+		{
+			int size;
+			return shown.TryGetValue(at, out size) ? size : (int)Math.Round(at * 100.0 / (int)zoomLevel);
 		}
 	}
 }
