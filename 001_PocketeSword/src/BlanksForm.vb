@@ -42,6 +42,17 @@ Public Class BlanksForm
     Private m_nMissed As Integer
 
     ''' <summary>
+    ''' The option button that the tap under way has checked. Mono checks a button as a tap gives
+    ''' it the focus, before the tap's click, so a pick is judged at the click, once, and only when
+    ''' the tap checked its button.
+    ''' </summary>
+    Private m_oPicked As RadioButton
+
+    Private Sub RadioButtonBlanks_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks1.CheckedChanged, RadioButtonBlanks2.CheckedChanged, RadioButtonBlanks3.CheckedChanged, RadioButtonBlanks4.CheckedChanged, RadioButtonBlanks5.CheckedChanged, RadioButtonBlanks6.CheckedChanged
+        If sender.Checked Then m_oPicked = sender
+    End Sub
+
+    ''' <summary>
     ''' m_nRandom1 to m_nRandom6 hold the 1-based word positions of the blanks in ascending order. A
     ''' value of 0 marks an unused slot; a verse with fewer words has fewer blanks, and the unused
     ''' slots come first, so the last blank is always m_nRandom6. They are set only in
@@ -114,18 +125,16 @@ Public Class BlanksForm
     ''' repeated in the five handlers below; only the button they read differs, so any change has to
     ''' be made in all six.
     ''' </summary>
-    Private Sub RadioButtonBlanks1_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks1.CheckedChanged
+    Private Sub RadioButtonBlanks1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks1.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         ' Errors do not leave the handler here. A failing statement is skipped and the next one
         ' runs, so a bad index or an unreachable viewer does not stop the rest of the method.
         On Error Resume Next
-        ' Checking one radio button in PanelBlanks unchecks the previous one, and RandomChoices
-        ' unchecks all six. Each of those changes raises CheckedChanged, so only the button that
-        ' has just become checked may be judged. Without this guard every change would be scored
-        ' twice.
-        If Not RadioButtonBlanks1.Checked Then Exit Sub
+        ' Only a tap that checked its button is judged, once. Tapping the button already checked
+        ' checks nothing and is not judged.
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Every redraw starts again from the unblanked verse markup. The blanks still open are
         ' re-applied below, so words already answered show again without tracking what was
         ' revealed.
@@ -151,8 +160,8 @@ Public Class BlanksForm
                     m_nWordPosition = m_nRandom2
                 Else
                     ' Nothing is redrawn and the options are left as they are. The wrong button
-                    ' stays checked, so clicking it again raises no CheckedChanged and is not
-                    ' counted a second time.
+                    ' stays checked, so clicking it again checks nothing and is not counted a
+                    ' second time.
                     bMistake = True
                 End If
             Case m_nRandom2
@@ -370,16 +379,15 @@ Public Class BlanksForm
     End Sub
 
     ''' <summary>
-    ''' Same as RadioButtonBlanks1_CheckedChanged, but judges the text of the second option button.
+    ''' Same as RadioButtonBlanks1_Click, but judges the text of the second option button.
     ''' </summary>
-    Private Sub RadioButtonBlanks2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks2.CheckedChanged
+    Private Sub RadioButtonBlanks2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks2.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         On Error Resume Next
-        ' Only the button that has just become checked is judged. The unchecking raised by the
-        ' other buttons or by RandomChoices exits here.
-        If Not RadioButtonBlanks2.Checked Then Exit Sub
+        ' Only a tap that checked its button is judged.
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Every redraw re-blanks from the unblanked markup, so answered words reappear.
         sTextTemp = m_sMemoryText
         ' The first non-zero blank position equal to m_nWordPosition selects the branch. Unused
@@ -601,15 +609,15 @@ Public Class BlanksForm
     End Sub
 
     ''' <summary>
-    ''' Same as RadioButtonBlanks1_CheckedChanged, but judges the text of the third option button.
+    ''' Same as RadioButtonBlanks1_Click, but judges the text of the third option button.
     ''' </summary>
-    Private Sub RadioButtonBlanks3_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks3.CheckedChanged
+    Private Sub RadioButtonBlanks3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks3.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         On Error Resume Next
-        ' Skips the unchecking events from the other buttons and from RandomChoices.
-        If Not RadioButtonBlanks3.Checked Then Exit Sub
+        ' Skips a tap that checked nothing.
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Working copy of the unblanked markup. The blanks still open are re-applied below.
         sTextTemp = m_sMemoryText
         Select Case m_nWordPosition
@@ -827,15 +835,15 @@ Public Class BlanksForm
     End Sub
 
     ''' <summary>
-    ''' Same as RadioButtonBlanks1_CheckedChanged, but judges the text of the fourth option button.
+    ''' Same as RadioButtonBlanks1_Click, but judges the text of the fourth option button.
     ''' </summary>
-    Private Sub RadioButtonBlanks4_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks4.CheckedChanged
+    Private Sub RadioButtonBlanks4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks4.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         On Error Resume Next
-        ' Only a newly checked button is judged; uncheck events leave here.
-        If Not RadioButtonBlanks4.Checked Then Exit Sub
+        ' Only a newly checked button is judged.
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Each redraw starts from the unblanked verse.
         sTextTemp = m_sMemoryText
         Select Case m_nWordPosition
@@ -1050,16 +1058,15 @@ Public Class BlanksForm
     End Sub
 
     ''' <summary>
-    ''' Same as RadioButtonBlanks1_CheckedChanged, but judges the text of the fifth option button.
+    ''' Same as RadioButtonBlanks1_Click, but judges the text of the fifth option button.
     ''' </summary>
-    Private Sub RadioButtonBlanks5_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks5.CheckedChanged
+    Private Sub RadioButtonBlanks5_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks5.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         On Error Resume Next
-        ' Filters out the uncheck events raised when another button is checked or by
-        ' RandomChoices.
-        If Not RadioButtonBlanks5.Checked Then Exit Sub
+        ' Filters out a tap on the button already checked.
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Starts from the unblanked markup on every pick.
         sTextTemp = m_sMemoryText
         Select Case m_nWordPosition
@@ -1276,16 +1283,16 @@ Public Class BlanksForm
     End Sub
 
     ''' <summary>
-    ''' Same as RadioButtonBlanks1_CheckedChanged, but judges the text of the sixth option button.
+    ''' Same as RadioButtonBlanks1_Click, but judges the text of the sixth option button.
     ''' That button is hidden for verses of fewer than six words.
     ''' </summary>
-    Private Sub RadioButtonBlanks6_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks6.CheckedChanged
+    Private Sub RadioButtonBlanks6_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonBlanks6.Click
         Dim nLoop As Integer
         Dim bMistake As Boolean
         Dim sTextTemp As String
         On Error Resume Next
         ' Only a button that has just become checked is scored.
-        If Not RadioButtonBlanks6.Checked Then Exit Sub
+        If sender IsNot m_oPicked Then Exit Sub Else m_oPicked = Nothing
         ' Every redraw begins with the unblanked verse.
         sTextTemp = m_sMemoryText
         Select Case m_nWordPosition
@@ -1707,7 +1714,6 @@ Public Class BlanksForm
         ' Start with the first blank in reading order, in the first slot in use.
         m_nWordPosition = Choose(8 - Math.Min(Math.Max(nWordOccurrenceCount, 2), 7), m_nRandom1, m_nRandom2, m_nRandom3, m_nRandom4, m_nRandom5, m_nRandom6)
         ' This also unchecks all six buttons, so no pick from the previous verse stays selected.
-        ' The resulting CheckedChanged events exit at their guards.
         RandomChoices(m_nWordPosition)
         ' Cleared after the options are set. When reached from a handler, the old count has
         ' already been shown.
@@ -1825,9 +1831,8 @@ Public Class BlanksForm
                 RadioButtonBlanks5.Text = WordOccurrences.Item(nRand5 - 1).Description
                 RadioButtonBlanks6.Text = WordOccurrences.Item(nChoice - 1).Description
         End Select
-        ' Every button is unchecked so any of them can be picked next and raise CheckedChanged.
-        ' This matters most for the button just clicked correctly. Each uncheck raises
-        ' CheckedChanged, which the handlers ignore because the button is not checked.
+        ' Every button is unchecked so that a tap on any of them checks it and is judged. This
+        ' matters most for the button just clicked correctly.
         RadioButtonBlanks1.Checked = False
         RadioButtonBlanks2.Checked = False
         RadioButtonBlanks3.Checked = False

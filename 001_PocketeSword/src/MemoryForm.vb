@@ -162,13 +162,13 @@ End Sub
 		End If
 	End Sub
 
-	Private Sub MemoryForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+	Private Sub MemoryForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize, MyBase.VisibleChanged
 		
 		On Error Resume Next
 		
 		If ComboBoxMemoryVerses.Visible Then
             HtmlViewerPreview.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - 176 * g_nResScaler)
-            ComboBoxMemoryVerses.Bounds = New Rectangle(4, Me.Height - 24 * g_nResScaler, Me.ClientSize.Width - 8 * g_nResScaler, 22 * g_nResScaler)
+            ComboBoxMemoryVerses.Bounds = New Rectangle(4, Me.ClientSize.Height - 24 * g_nResScaler, Me.ClientSize.Width - 8 * g_nResScaler, 22 * g_nResScaler)
 		Else
             HtmlViewerPreview.Size = New Size(Me.ClientSize.Width - 8 * g_nResScaler, Me.ClientSize.Height - 152 * g_nResScaler)
 		End If

@@ -102,6 +102,9 @@ Public Class PositionForm
             ' A correct word leaves the list; a wrong tap leaves it there and only adds to the
             ' miss count.
             ListBoxPosition.Items.Remove(objWord)
+            ' Mono keeps the list scrolled past a removed word, with no scroll bar left to bring
+            ' the first words back, so the list starts again from its top.
+            ListBoxPosition.TopIndex = 0
             ' The position passes the word count only after the last word is found; the result is
             ' shown and a new random verse starts at once.
             If m_nWordPosition > WordOccurrences.Count() Then

@@ -381,7 +381,9 @@ Public Class ReadingForm
                 .BeginUpdate()
                 .Nodes.Clear()
                 .CheckBoxes = True
-                .Indent = 4
+                ' Mono draws each check box inside the indent, so the indent makes room for it
+                ' before the name.
+                .Indent = 16
                 ntBible = .Nodes.Add("Bible")
                 ntBible.Tag = "Bible"
                 ntBible.Checked = True

@@ -34,6 +34,17 @@ Public Class ReferenceForm
     ''' </summary>
     Private m_nMissed As Integer
 
+    ''' <summary>
+    ''' The option button that the tap under way has checked. Mono checks a button as a tap gives
+    ''' it the focus, before the tap's click, so a pick is judged at the click, once, and only when
+    ''' the tap checked its button.
+    ''' </summary>
+    Private m_oPicked As RadioButton
+
+    Private Sub RadioButtonReference_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButtonReference1.CheckedChanged, RadioButtonReference2.CheckedChanged, RadioButtonReference3.CheckedChanged, RadioButtonReference4.CheckedChanged, RadioButtonReference5.CheckedChanged, RadioButtonReference6.CheckedChanged
+        If sender.Checked Then m_oPicked = sender
+    End Sub
+
     Private Sub ReferenceForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         On Error Resume Next
         ' The separator sits at 24, between the label (ending at 24) and the viewer (starting at
@@ -70,14 +81,13 @@ Public Class ReferenceForm
     ''' All six handlers are identical apart from their button, so a change must be made in each of
     ''' them.
     ''' </summary>
-    Private Sub RadioButtonReference1_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference1.CheckedChanged
+    Private Sub RadioButtonReference1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference1.Click
         On Error Resume Next
-        ' This handler runs on both check and uncheck. Picking one option unchecks the previously
-        ' picked one in the same panel, and that unchecked event must not count as a miss, so only
-        ' the checked event continues.
-        If RadioButtonReference1.Checked = False Then
+        ' Only a tap that checked its option is judged, once.
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         ' Correctness is decided by text alone, so any option whose text equals the answer's
         ' reference counts as correct.
         If RadioButtonReference1.Text = MemoryTestVerse.Reference Then
@@ -91,16 +101,17 @@ Public Class ReferenceForm
             BuildReferenceTest()
         Else
             ' A wrong option picked again after choosing another option counts again. Re-clicking
-            ' an option that is already checked raises no event and adds nothing.
+            ' an option that is already checked checks nothing and adds nothing.
             m_nMissed = m_nMissed + 1
         End If
     End Sub
 
-    Private Sub RadioButtonReference2_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference2.CheckedChanged
+    Private Sub RadioButtonReference2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference2.Click
         On Error Resume Next
-        If RadioButtonReference2.Checked = False Then
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         If RadioButtonReference2.Text = MemoryTestVerse.Reference Then
             If m_nMissed = 0 Then
                 MessageBox.Show("Correct, no mistakes!", "Pocket e-Sword", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -113,11 +124,12 @@ Public Class ReferenceForm
         End If
     End Sub
 
-    Private Sub RadioButtonReference3_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference3.CheckedChanged
+    Private Sub RadioButtonReference3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference3.Click
         On Error Resume Next
-        If RadioButtonReference3.Checked = False Then
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         If RadioButtonReference3.Text = MemoryTestVerse.Reference Then
             If m_nMissed = 0 Then
                 MessageBox.Show("Correct, no mistakes!", "Pocket e-Sword", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -130,11 +142,12 @@ Public Class ReferenceForm
         End If
     End Sub
 
-    Private Sub RadioButtonReference4_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference4.CheckedChanged
+    Private Sub RadioButtonReference4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference4.Click
         On Error Resume Next
-        If RadioButtonReference4.Checked = False Then
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         If RadioButtonReference4.Text = MemoryTestVerse.Reference Then
             If m_nMissed = 0 Then
                 MessageBox.Show("Correct, no mistakes!", "Pocket e-Sword", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -148,11 +161,12 @@ Public Class ReferenceForm
     End Sub
 
 
-    Private Sub RadioButtonReference5_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference5.CheckedChanged
+    Private Sub RadioButtonReference5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference5.Click
         On Error Resume Next
-        If RadioButtonReference5.Checked = False Then
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         If RadioButtonReference5.Text = MemoryTestVerse.Reference Then
             If m_nMissed = 0 Then
                 MessageBox.Show("Correct, no mistakes!", "Pocket e-Sword", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -166,11 +180,12 @@ Public Class ReferenceForm
     End Sub
 
 
-    Private Sub RadioButtonReference6_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference6.CheckedChanged
+    Private Sub RadioButtonReference6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButtonReference6.Click
         On Error Resume Next
-        If RadioButtonReference6.Checked = False Then
+        If sender IsNot m_oPicked Then
             Exit Sub
         End If
+        m_oPicked = Nothing
         If RadioButtonReference6.Text = MemoryTestVerse.Reference Then
             If m_nMissed = 0 Then
                 MessageBox.Show("Correct, no mistakes!", "Pocket e-Sword", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
@@ -305,8 +320,8 @@ Public Class ReferenceForm
                 RadioButtonReference5.Text = Memorize.Item(nTest5 - 1).Reference
                 RadioButtonReference6.Text = MemoryTestVerse.Reference
         End Select
-        ' These are cleared only after the new texts are set. Each uncheck raises the handler
-        ' above, which exits early because Checked is False, so clearing adds no mistake.
+        ' These are cleared only after the new texts are set, so that a tap on any option checks
+        ' it and is judged.
         RadioButtonReference1.Checked = False
         RadioButtonReference2.Checked = False
         RadioButtonReference3.Checked = False

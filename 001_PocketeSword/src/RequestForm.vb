@@ -72,7 +72,7 @@ Public Class RequestForm
 
     End Sub
 
-    Private Sub RequestForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub RequestForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize, Me.VisibleChanged
 
         On Error Resume Next
 
@@ -80,7 +80,7 @@ Public Class RequestForm
             Me.TextBoxPrayer.Size = New Size(Me.ClientSize.Width - (8 * g_nResScaler), Me.ClientSize.Height - (210 * g_nResScaler))
         ElseIf Me.ComboBoxRequests.Visible Then
             Me.TextBoxPrayer.Size = New Size(Me.ClientSize.Width - (8 * g_nResScaler), Me.ClientSize.Height - (154 * g_nResScaler))
-            Me.ComboBoxRequests.Bounds = New Rectangle(4, Me.Height - (24 * g_nResScaler), Me.ClientSize.Width - (8 * g_nResScaler), 22 * g_nResScaler)
+            Me.ComboBoxRequests.Bounds = New Rectangle(4, Me.ClientSize.Height - (24 * g_nResScaler), Me.ClientSize.Width - (8 * g_nResScaler), 22 * g_nResScaler)
         Else
             Me.TextBoxPrayer.Size = New Size(Me.ClientSize.Width - (8 * g_nResScaler), Me.ClientSize.Height - (130 * g_nResScaler))
         End If

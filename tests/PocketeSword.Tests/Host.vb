@@ -141,13 +141,14 @@ Public Module Host
         oTimer.Start()
     End Sub
 
-    ''' <summary>Answers the next message box (Mono's MessageBoxForm) with the button sButton, keeping its text in asTexts.</summary>
-    Public Sub AnswerMessageBox(ByVal sButton As String, Optional ByVal asTexts As List(Of String) = Nothing)
+    ''' <summary>Answers the next message box (Mono's MessageBoxForm), or with bEvery each one until the
+    ''' timer given back is disposed, with the button sButton, keeping its text in asTexts.</summary>
+    Public Function AnswerMessageBox(ByVal sButton As String, Optional ByVal asTexts As List(Of String) = Nothing, Optional ByVal bEvery As Boolean = False) As Timer
         Dim oTimer As New Timer With {.Interval = 20}
         AddHandler oTimer.Tick, Sub()
                                     For Each oForm As Form In Application.OpenForms
                                         If oForm.Visible AndAlso oForm.GetType().Name = "MessageBoxForm" Then
-                                            oTimer.Dispose()
+                                            If Not bEvery Then oTimer.Dispose()
                                             If asTexts IsNot Nothing Then asTexts.Add(oForm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oForm))
                                             For Each oControl As Control In oForm.Controls
                                                 If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = sButton Then DirectCast(oControl, Button).PerformClick()
@@ -157,7 +158,8 @@ Public Module Host
                                     Next
                                 End Sub
         oTimer.Start()
-    End Sub
+        Return oTimer
+    End Function
 
     ''' <summary>Raises a control's event the way Windows Forms does, through its protected method sMethod (OnClick, OnMouseUp, ...).</summary>
     Public Sub Raise(ByVal oControl As Object, ByVal sMethod As String, Optional ByVal e As EventArgs = Nothing)
@@ -167,6 +169,12 @@ Public Module Host
     ''' <summary>Clicks a control the way a tap does, through its protected OnClick.</summary>
     Public Sub Tap(ByVal oControl As Control)
         Raise(oControl, "OnClick")
+    End Sub
+
+    ''' <summary>Picks a radio button as a tap does: it takes the focus, then the click.</summary>
+    Public Sub TapRadio(ByVal oButton As RadioButton)
+        oButton.Focus()
+        Tap(oButton)
     End Sub
 
     ''' <summary>Taps the control found at oControl's centre on its form, once that point is inside the

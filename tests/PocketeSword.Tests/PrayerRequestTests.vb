@@ -64,6 +64,26 @@ Public Class PrayerRequestTests
         Assert.Equal({"Family|Health for all|True", "Family|Supplication|Daily", "Friends", "|False"}, asSeen)
     End Sub
 
+    <Fact>
+    Public Sub EditShowsTheListOfRequestsWhereATapReachesIt()
+        Dim oMain As MainForm = StartWithBible()
+        AddPrayerRequest("Family", 1, 2, Today, "Health for all")
+        Dim sPicked As String = Nothing
+        WhenShown(Of PrayerForm)(Sub(oForm)
+                                     WhenShown(Of RequestForm)(Sub(oRequest)
+                                                                   TapWhereShown(oRequest.ComboBoxRequests)
+                                                                   sPicked = oRequest.ComboBoxRequests.Text
+                                                                   Tap(PictureButtons(oRequest)(0))
+                                                               End Sub)
+                                     oForm.ListBoxPrayer.SelectedIndex = 0
+                                     oForm.ButtonEdit.PerformClick()
+                                     Tap(PictureButtons(oForm)(0))
+                                 End Sub)
+        oMain.MenuItemPrayerRequests.PerformClick()
+        [Stop]()
+        Assert.Equal("Family", sPicked)
+    End Sub
+
     ''' <summary>Requests start on 10 March 2026 (frequency 1 Once … 5 Answered), typed so that the list's order by type is reversed.</summary>
     <Theory>
     <InlineData(-1, "")>

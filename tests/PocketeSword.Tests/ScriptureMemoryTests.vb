@@ -3,11 +3,11 @@ Imports Lantaro.Windows.Forms
 ''' <summary>Job 23, Scripture Memory: MemorizeForm, MemoryForm, Review and the four tests.</summary>
 Public Class ScriptureMemoryTests
 
-    ''' <summary>Verses whose distinct words differ in length, so a blank's length names its word.</summary>
+    ''' <summary>Verses whose distinct words differ in length, so a blank's length names its word; Joh 3:16 has 14 words.</summary>
     Private Shared ReadOnly Verses() As Object = { _
         19, 23, 1, "The LORD'S my shepherd", _
         43, 11, 35, "Jesus wept.", _
-        43, 3, 16, "For God so loved the world", _
+        43, 3, 16, "For God so loved the world, that he gave his one and only Son.", _
         19, 150, 6, "Amen.", _
         19, 150, 1, "O ye all, LORD; bless", _
         19, 150, 2, "O ye all, LORD; bless people", _
@@ -45,12 +45,13 @@ Public Class ScriptureMemoryTests
         Dim sResult As String = Nothing
         WhenShown(Of T)(Sub(d)
                             s_asScore.Clear()
-                            AnswerMessageBox("OK", s_asScore)
+                            Dim oAnswer As Timer = AnswerMessageBox("OK", s_asScore, True)
                             Try
                                 sResult = act(d)
                             Catch ex As Exception
                                 sResult = ex.ToString()
                             End Try
+                            oAnswer.Dispose()
                             Tap(PictureButtons(d)(0))
                         End Sub)
         oButton.PerformClick()
@@ -81,6 +82,7 @@ Public Class ScriptureMemoryTests
                        aLists.Add(Listed(f))
                        WhenShown(Of MemoryForm)(Sub(m)
                                                     sEditPreview = Shown(m.HtmlViewerPreview)
+                                                    TapWhereShown(m.ComboBoxMemoryVerses)
                                                     m.TextBoxVerse.Text = "Ps 23:1"
                                                     Raise(m.TextBoxVerse, "OnLostFocus")
                                                     m.ComboBoxCategory.SelectedIndex = m.ComboBoxCategory.Items.IndexOf("Hope")
@@ -152,22 +154,22 @@ Public Class ScriptureMemoryTests
     ''' <summary>The length of the first blank the viewer shows.</summary>
     Private Shared Function BlankLength(ByVal oViewer As HTMLViewer) As Integer
         Dim sShown As String = Shown(oViewer)
-        Dim nStart As Integer = sShown.IndexOf(ChrW(&H1E))
+        Dim nStart As Integer = sShown.IndexOf("_"c)
         If nStart < 0 Then Return 0
         Dim nEnd As Integer = nStart + 1
         While nEnd < sShown.Length AndAlso sShown(nEnd) = "_"c
             nEnd += 1
         End While
-        Return nEnd - nStart - 1
+        Return nEnd - nStart
     End Function
 
     <Theory>
-    <InlineData("Joh 11:35", 1, "1 mistake")>
-    <InlineData("Psa 150:6", 0, "no mistakes")>
-    <InlineData("Psa 23:1", 1, "1 mistake")>
-    <InlineData("Psa 150:1", 2, "2 mistake")>
-    <InlineData("Psa 150:2", 1, "1 mistake")>
-    <InlineData("Psa 150:3", 1, "1 mistake")>
+    <InlineData("Joh 11:35", 1, "Correct, with 1 mistake(s).")>
+    <InlineData("Psa 150:6", 0, "Correct, no mistakes!")>
+    <InlineData("Psa 23:1", 1, "Correct, with 1 mistake(s).")>
+    <InlineData("Psa 150:1", 2, "Correct, with 2 mistake(s).")>
+    <InlineData("Psa 150:2", 1, "Correct, with 1 mistake(s).")>
+    <InlineData("Psa 150:3", 1, "Correct, with 1 mistake(s).")>
     Public Sub FillInTheBlanksEndsEachVerseWithItsScore(ByVal sReference As String, ByVal nWrong As Integer, ByVal sScore As String)
         Dim sResult As String = Nothing
         InMemorize(Sub(f)
@@ -180,17 +182,17 @@ Public Class ScriptureMemoryTests
                                    Dim bRight As Boolean = nSteps >= nWrong
                                    For Each oButton As RadioButton In aButtons
                                        If oButton.Visible AndAlso Not oButton.Checked AndAlso (oButton.Text.Length = nLength) = bRight Then
-                                           oButton.Checked = True
+                                           TapRadio(oButton)
                                            Exit For
                                        End If
                                    Next
                                    nSteps += 1
                                End While
-                               Return String.Concat(s_asScore) & BlankLength(b.HtmlViewerBlanks)
+                               Return String.Join("|", s_asScore) & "#" & BlankLength(b.HtmlViewerBlanks)
                            End Function)
                    End Sub, sReference, "(none)", 1, Today)
-        Assert.Contains(sScore, sResult)
-        Assert.NotEqual("0", sResult.Substring(sResult.Length - 1))
+        Assert.Equal(sScore, sResult.Split("#"c)(0))
+        Assert.NotEqual("0", sResult.Split("#"c)(1))
     End Sub
 
     <Fact>
@@ -207,29 +209,29 @@ Public Class ScriptureMemoryTests
                            End Function)
                    End Sub, "Psa 23:1", "Hope", 1, Today)
         Assert.DoesNotContain("LORD", sFirst)
-        Assert.Contains(ChrW(&H1E) & "____'" & ChrW(&H1E) & "_ ", sFirst)
+        Assert.Contains(" ____'_ ", sFirst)
         Assert.Contains("Correct, with 1 mistake(s).", sResult)
     End Sub
 
     <Fact>
-    Public Sub WordPositionTakesTheWordsInTheirOrder()
+    Public Sub WordPositionTakesTheWordsInTheirOrderEachWhereItShows()
         Dim sShown As String = Nothing, sResult As String = Nothing
         InMemorize(Sub(f)
                        sResult = RunTest(Of PositionForm)(f.ButtonPosition, _
                            Function(p)
-                               For Each sWord As String In {"WEPT", "JESUS", "WEPT"}
-                                   For n As Integer = 0 To p.ListBoxPosition.Items.Count - 1
-                                       If p.ListBoxPosition.Items(n).Description = sWord Then
-                                           p.ListBoxPosition.SelectedIndex = n
-                                           Exit For
-                                       End If
-                                   Next
-                                   If sShown Is Nothing Then sShown = Shown(p.HtmlViewerPosition)
+                               Dim oList As ListBox = p.ListBoxPosition
+                               sShown = Shown(p.HtmlViewerPosition)
+                               For Each sWord As String In "GOD FOR GOD SO LOVED THE WORLD THAT HE GAVE HIS ONE AND ONLY SON".Split(" "c)
+                                   Dim n As Integer = oList.Items.Cast(Of WordClass).ToList().FindIndex(Function(o) o.Description = sWord)
+                                   ' The user scrolls only where the list has more words than it shows.
+                                   If oList.Items.Count * oList.ItemHeight > oList.ClientSize.Height AndAlso Not oList.ClientRectangle.Contains(oList.GetItemRectangle(n).Location) Then oList.TopIndex = n
+                                   Assert.True(oList.ClientRectangle.Contains(oList.GetItemRectangle(n).Location), sWord & " is out of sight")
+                                   oList.SelectedIndex = n
                                Next
                                Return String.Concat(s_asScore)
                            End Function)
-                   End Sub, "Joh 11:35", "(none)", 1, Today)
-        Assert.Contains(ChrW(&H1E) & "_____ " & ChrW(&H1E) & "____.", sShown)
+                   End Sub, "Joh 3:16", "(none)", 1, Today)
+        Assert.Contains(" ___ __ _____ ___ _____, ____ __ ____ ___ ___ ___ ____ ___.", sShown)
         Assert.Contains("Correct, with 1 mistake(s).", sResult)
     End Sub
 
@@ -240,19 +242,21 @@ Public Class ScriptureMemoryTests
                        sResult = RunTest(Of ReferenceForm)(f.ButtonReference, _
                            Function(r)
                                Dim aButtons() As RadioButton = {r.RadioButtonReference1, r.RadioButtonReference2, r.RadioButtonReference3, r.RadioButtonReference4, r.RadioButtonReference5, r.RadioButtonReference6}
-                               Dim sShown As String = Shown(r.HtmlViewerReference)
-                               Dim sRight As String = If(sShown.Contains("wept"), "Joh 11:35", If(sShown.Contains("LORD"), "Psa 23:1", "Joh 3:16"))
                                Dim sOffered As String = ""
                                For Each oButton As RadioButton In aButtons
                                    If oButton.Visible Then sOffered &= oButton.Text & ";"
                                Next
-                               aButtons.First(Function(b) b.Visible AndAlso b.Text <> sRight).Checked = True
-                               aButtons.First(Function(b) b.Text = sRight).Checked = True
-                               Return String.Concat(s_asScore) & " " & String.Join(";", sOffered.Split(";"c).OrderBy(Function(x) x))
+                               ' The right reference first, then a wrong one and the right one.
+                               For Each bWrong As Boolean In {False, True}
+                                   Dim sShown As String = Shown(r.HtmlViewerReference)
+                                   Dim sRight As String = If(sShown.Contains("wept"), "Joh 11:35", If(sShown.Contains("LORD"), "Psa 23:1", "Joh 3:16"))
+                                   If bWrong Then TapRadio(aButtons.First(Function(b) b.Visible AndAlso b.Text <> sRight))
+                                   TapRadio(aButtons.First(Function(b) b.Text = sRight))
+                               Next
+                               Return String.Join("|", s_asScore) & " " & String.Join(";", sOffered.Split(";"c).OrderBy(Function(x) x))
                            End Function)
                    End Sub, "Joh 11:35", "(none)", 1, Today, "Psa 23:1", "(none)", 1, Today, "Joh 3:16", "(none)", 1, Today)
-        Assert.Contains("Correct, with 1 mistake(s).", sResult)
-        Assert.EndsWith(" ;Joh 11:35;Joh 3:16;Psa 23:1", sResult)
+        Assert.Equal("Correct, no mistakes!|Correct, with 1 mistake(s). ;Joh 11:35;Joh 3:16;Psa 23:1", sResult)
     End Sub
 
     <Theory>

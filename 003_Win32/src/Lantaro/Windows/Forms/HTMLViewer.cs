@@ -468,7 +468,7 @@ namespace Lantaro.Windows.Forms
 
 		/// <summary>
 		/// Appends decoded text, white space runs folded into one space as HTML does; a no-break
-		/// space stays a space of its own.
+		/// space stays a space of its own, and other control characters are not shown.
 		/// </summary>
 		private void AppendText(string text)
 		{
@@ -476,6 +476,8 @@ namespace Lantaro.Windows.Forms
 			{
 				if (c == ' ' || c == '\t' || c == '\r' || c == '\n' || c == '\f')
 					space = true;
+				else if (char.IsControl(c))
+					continue;
 				else
 				{
 					FlushSpace();
