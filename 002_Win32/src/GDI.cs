@@ -16,6 +16,7 @@ namespace Win32
 		[StructLayout(LayoutKind.Sequential)]
 		internal struct _MonoDIBSpec {
 			internal GDI.BITMAPINFOHEADER ih;
+			[MarshalAs(UnmanagedType.ByValArray, SizeConst=2)]
 			internal GDI.RGBQUAD[] Colors;
 			internal void Init() {
 				ih = new GDI.BITMAPINFOHEADER();
@@ -44,22 +45,22 @@ namespace Win32
 			internal int biSize;
 			internal int biWidth;
 			internal int biHeight;
-			internal int biPlanes;
-			internal int biBitCount;
+			internal ushort biPlanes;
+			internal ushort biBitCount;
 			internal int biCompression;
 			internal int biSizeImage;
-			internal long biXPelsPerMeter;
-			internal long biYPelsPerMeter;
+			internal int biXPelsPerMeter;
+			internal int biYPelsPerMeter;
 			internal uint biClrUsed;
 			internal uint biClrImportant;
 		}
-		[StructLayout(LayoutKind.Sequential)]
+		[StructLayout(LayoutKind.Sequential, Pack=2)]
 		internal struct BITMAPFILEHEADER
 		{
-			internal int bfType;
+			internal ushort bfType;
 			internal int bfSize;
-			internal int bfReserved1;
-			internal int bfReserved2;
+			internal ushort bfReserved1;
+			internal ushort bfReserved2;
 			internal uint bfOffBits;
 		}
 
@@ -70,8 +71,8 @@ namespace Win32
 			internal int bmWidth;
 			internal int bmHeight;
 			internal int bmWidthBytes;
-			internal int bmPlanes;
-			internal int bmBitsPixel;
+			internal ushort bmPlanes;
+			internal ushort bmBitsPixel;
 			internal IntPtr bmBits;
 		}
 		[StructLayout(LayoutKind.Sequential)]
@@ -101,6 +102,7 @@ namespace Win32
 		/// A class rather than a struct, so GetWindowRect receives a reference and fills this
 		/// instance without ref.
 		/// </summary>
+		[StructLayout(LayoutKind.Sequential)]
 		internal class RECT
 		{
 			internal int left;
