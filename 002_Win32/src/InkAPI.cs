@@ -375,10 +375,10 @@ namespace Win32
 		internal static extern int SetBkColor( IntPtr hdc, int crColor );
 		[DllImport("coredll.dll")]
 		internal static extern int SetTextColor( IntPtr hdc, int crColor );
-		[DllImport("commctrl.dll")]
+		[DllImport("coredll.dll")]
 		internal static extern IntPtr CreateFile(string lpFileName,  uint dwDesiredAccess,
                            uint dwShareMode,  IntPtr lpSecurityAttributes,   uint dwCreationDispostion,  uint dwFlagsAndAttributes,  IntPtr hTemplateFile);
-		[DllImport("commctrl.dll")]
+		[DllImport("coredll.dll")]
 		internal static extern int GetFileSize(  IntPtr hFile, IntPtr lpFileSizeHigh	);
 		/// <summary>
 		/// The SendMessageW entry point is bound explicitly, so that strings sent through it are
