@@ -170,6 +170,7 @@ namespace Win32
 		#endregion  // Methods
 		#region GDI API structs
 
+		[StructLayout(LayoutKind.Sequential)]
 		internal class RECT{
 			internal int left;
 			internal int top;
@@ -178,12 +179,13 @@ namespace Win32
 		};
 
 		/// <summary>
-		/// BITMAPINFO has a header followed by a colour table. Init reserves one entry. The array
-		/// is a managed reference, so it is not laid out inline the way the native struct is.
+		/// BITMAPINFO has a header followed by a colour table. Init reserves one entry, which is
+		/// marshaled inline after the header as in the native struct.
 		/// </summary>
 		internal struct BITMAPINFO 
 		{
 			internal BITMAPINFOHEADER bmiHeader;
+			[MarshalAs(UnmanagedType.ByValArray, SizeConst=1)]
 			internal RGBQUAD[] bmiColors;
 
 			internal void Init() 
@@ -200,6 +202,7 @@ namespace Win32
 		internal struct _MonoDIBSpec 
 		{		
 			internal BITMAPINFOHEADER ih;
+			[MarshalAs(UnmanagedType.ByValArray, SizeConst=2)]
 			internal RGBQUAD [] Colors;
 
 			internal void Init() 
@@ -215,17 +218,18 @@ namespace Win32
 			internal int bmWidth;
 			internal int bmHeight;
 			internal int bmWidthBytes;
-			internal int bmPlanes;
-			internal int bmBitsPixel; 
+			internal short bmPlanes;
+			internal short bmBitsPixel; 
 			internal IntPtr bmBits;
 		}
 
+		[StructLayout(LayoutKind.Sequential, Pack=2)]
 		internal struct BITMAPFILEHEADER
 		{ 
-			internal int bfType;
+			internal short bfType;
 			internal int bfSize;
-			internal int bfReserved1; 
-			internal int bfReserved2; 
+			internal short bfReserved1; 
+			internal short bfReserved2; 
 			internal uint bfOffBits;
 		}
 
@@ -235,12 +239,12 @@ namespace Win32
 			internal int biSize;
 			internal int biWidth;
 			internal int biHeight;
-			internal int biPlanes;
-			internal int biBitCount;
+			internal short biPlanes;
+			internal short biBitCount;
 			internal int biCompression;
 			internal int biSizeImage;
-			internal long biXPelsPerMeter;
-			internal long biYPelsPerMeter;
+			internal int biXPelsPerMeter;
+			internal int biYPelsPerMeter;
 			internal uint biClrUsed;
 			internal uint biClrImportant;
 		}
@@ -249,6 +253,7 @@ namespace Win32
 		{
 			internal BITMAP      dsBm;
 			internal BITMAPINFOHEADER    dsBmih;
+			[MarshalAs(UnmanagedType.ByValArray, SizeConst=3)]
 			internal int[]      dsBitfields;
 			internal IntPtr      dshSection;
 			internal uint      dsOffset;
