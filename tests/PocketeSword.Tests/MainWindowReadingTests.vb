@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Lantaro.Windows.Forms
 
 ''' <summary>
-''' Issue 7, jobs 1 to 7: start and first run, Resource Location, reading a chapter, going to a
+''' The main window's reading: start and first run, Resource Location, reading a chapter, going to a
 ''' reference, previous/next chapter, Compare/Parallel and Bible Options, clicks in the Bible view.
 ''' </summary>
 Public Class MainWindowReadingTests

@@ -1,6 +1,6 @@
 Imports Lantaro.Windows.Forms
 
-''' <summary>Jobs 8 to 14 of the main window: history, text size, Commentary and Dictionary tabs, About, Information, Font Options, settings.</summary>
+''' <summary>Study in the main window: history, text size, Commentary and Dictionary tabs, About, Information, Font Options, settings.</summary>
 Public Class MainWindowStudyTests
     Implements IDisposable
 

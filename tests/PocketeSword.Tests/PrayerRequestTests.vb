@@ -1,4 +1,4 @@
-''' <summary>What a user does on the date pickers of jobs 20 and 22.</summary>
+''' <summary>What a user does on the date pickers of the devotional and of prayer requests.</summary>
 Friend Module DayPicking
 
     ''' <summary>Picks a day on a date picker: a tap on its arrow drops the calendar down, the day is picked and another tap closes it.</summary>

@@ -1,6 +1,6 @@
 Imports Lantaro.Windows.Forms
 
-''' <summary>Job 23, Scripture Memory: MemorizeForm, MemoryForm, Review and the four tests.</summary>
+''' <summary>Scripture Memory: MemorizeForm, MemoryForm, Review and the four tests.</summary>
 Public Class ScriptureMemoryTests
 
     ''' <summary>Verses whose distinct words differ in length, so a blank's length names its word; Joh 3:16 has 14 words.</summary>

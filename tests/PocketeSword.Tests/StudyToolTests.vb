@@ -1,6 +1,6 @@
 Imports Lantaro.Windows.Forms
 
-''' <summary>Jobs 15-19: search, bookmarks, highlights, verse notes and the note editor.</summary>
+''' <summary>Search, bookmarks, highlights, verse notes and the note editor.</summary>
 Public Class StudyToolTests
 
     ''' <summary>Starts the program on a small Bible in a new folder.</summary>
