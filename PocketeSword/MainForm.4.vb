@@ -101,7 +101,7 @@ Partial Public Class MainForm
         ' Dim Buffer(1024) gives 1025 bytes, because the number is the upper bound. A single Read
         ' call fills at most that many bytes.
         Dim Buffer(1024) As Byte
-        Dim Street As FileStream
+        Dim oStream As FileStream
 
         FormSplash = New SplashForm
         ' DoEvents lets the splash screen paint before the loading below starts. The splash is
@@ -112,10 +112,10 @@ Partial Public Class MainForm
         ' The image is written only when note.jpg is absent, so an existing file is never
         ' replaced. If Read returns 0, an empty file is left behind.
         If Not File.Exists(g_sAppPath & "\note.jpg") Then
-            Street = New FileStream(g_sAppPath & "\note.jpg", FileMode.Create, FileAccess.Write)
+            oStream = New FileStream(g_sAppPath & "\note.jpg", FileMode.Create, FileAccess.Write)
             nResource = Assembly.GetExecutingAssembly.GetManifestResourceStream("Pocket_e_Sword.note.jpg").Read(Buffer, 0, Buffer.Length)
-            If nResource > 0 Then Street.Write(Buffer, 0, nResource)
-            Street.Close()
+            If nResource > 0 Then oStream.Write(Buffer, 0, nResource)
+            oStream.Close()
         End If
 
         Settings = New SettingsCollection

@@ -92,7 +92,7 @@ Public Class ResourceForm
         Dim cur_node As TreeNode
         Dim dir_info As System.IO.DirectoryInfo
         Dim sub_nodes() As String
-        Dim Sd1 As String
+        Dim sFolderName As String
 
         ' Display subfolders.
         sub_nodes = System.IO.Directory.GetDirectories(dir)
@@ -100,8 +100,8 @@ Public Class ResourceForm
         If sub_nodes.Length > 0 Then
             For Each sub_node As String In sub_nodes
                 dir_info = New System.IO.DirectoryInfo(sub_node)
-                Sd1 = System.IO.Path.GetFileName(sub_node)
-                cur_node = New TreeNode(Sd1)
+                sFolderName = System.IO.Path.GetFileName(sub_node)
+                cur_node = New TreeNode(sFolderName)
                 cur_node.Tag = sub_node
                 ' Storage-card folders carry the Temporary attribute, so they get the second image
                 ' in ImageListExplorer.
