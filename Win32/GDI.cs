@@ -203,9 +203,7 @@ namespace Win32
 		internal static IntPtr AllocHGlobal(IntPtr cb)
 		{
 
-			IntPtr pNewMem = LocalAlloc(0,(uint)(int)cb);
-
-			return pNewMem;
+			return LocalAlloc(0,(uint)cb);
 
 		}
 

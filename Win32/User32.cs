@@ -200,8 +200,7 @@ namespace Win32
 		/// </summary>
 		internal static int LOWORD(uint lValue)
 		{
-			uint a =  ((uint)lValue & 0xFFFF);
-			return (int)a;
+			return (int)(lValue & 0xFFFF);
 
 		}
 		/// <summary>
@@ -219,9 +218,7 @@ namespace Win32
 		internal static IntPtr AllocHGlobal(IntPtr cb)
 		{
 
-			IntPtr pNewMem = User32.LocalAlloc(0, (int)cb);
-
-			return pNewMem;
+			return User32.LocalAlloc(0, (int)cb);
 
 		}
 

@@ -274,8 +274,7 @@ namespace Win32
 		/// through GDI.FreeHGlobal.
 		/// </summary>
 		internal static IntPtr AllocHGlobal(IntPtr cb) {
-			IntPtr pNewMem = GDI.LocalAlloc (0, (uint) cb);
-			return pNewMem;      
+			return GDI.LocalAlloc (0, (uint) cb);
 		}
 
 		internal static void FreeHGlobal(IntPtr hglobal) {

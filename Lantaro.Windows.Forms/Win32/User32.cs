@@ -196,7 +196,7 @@ namespace Win32
 		/// so no sign bits come in.
 		/// </summary>
 		internal static int HIWORD(uint lValue)               {
-			return ((int)(((uint) (lValue)) >> 16) & 0xffff);
+			return ((int)(lValue >> 16) & 0xffff);
     }
 		#endregion  // Methods
 
@@ -207,8 +207,7 @@ namespace Win32
 		/// method passes it on without checking.
 		/// </summary>
 		internal static IntPtr AllocHGlobal(IntPtr cb) {
-			IntPtr pNewMem = User32.LocalAlloc (0, (uint) cb);
-			return pNewMem;      
+			return User32.LocalAlloc (0, (uint) cb);
 		}
 
 		/// <summary>

@@ -70,7 +70,7 @@ namespace Win32
             IntPtrGlobal = User32.AllocHGlobal((IntPtr)Marshal.SizeOf(disp));
 
             // copy our object into allocated memory
-            Marshal.StructureToPtr((object)disp, IntPtrGlobal, false);
+            Marshal.StructureToPtr(disp, IntPtrGlobal, false);
 
             // associate window with DISPSUB
             User32.SetWindowLong(hWndSource, GWL_USERDATA, IntPtrGlobal);
@@ -78,7 +78,7 @@ namespace Win32
             // dynamically subclass window by changing window procedure
             User32.SetWindowLong(hWndSource, MessageSubclass.GWL_WNDPROC, callBack);
 
-            return (IntPtr)callBack;
+            return callBack;
         }
 
         /// <summary>

@@ -52,7 +52,7 @@ namespace Lantaro.Windows.Forms
 			  {  
 				   // Only the first 8 characters are compared, so whatever follows them in the
 				   // buffer is ignored.
-				   string subRet = (string)ret.Substring(0, 8);
+				   string subRet = ret.Substring(0, 8);
                    if (subRet == compString)
                       return true;
 				   else
@@ -78,7 +78,7 @@ namespace Lantaro.Windows.Forms
            {
 			  if (SystemParametersInfo(SPI_GETPLATFORMTYPE, ret.Length, ret, 0) != 0) 
 			  {  
-				   string subRet = (string)ret.Substring(0, 8);
+				   string subRet = ret.Substring(0, 8);
                    if (subRet == compString)
                       platform = PPCPlatform.PocketPC2002;
 				   else
