@@ -127,7 +127,7 @@ Partial Public Class DevotionalForm
 
         If Environment.OSVersion.Version.Major < 5 Then
             bSelected = OpenClipboard(IntPtr.Zero)
-            htmlSel = GetClipboardData(13)
+            htmlSel = GetClipboardData(CF_UNICODETEXT)
             bSelected = CloseClipboard()
             ' A non-zero handle means the copy placed data, so text is selected.
             bSelected = CBool(IIf(htmlSel.ToInt32 <> 0, True, False))

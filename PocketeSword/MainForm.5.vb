@@ -466,11 +466,11 @@ Partial Public Class MainForm
                     HtmlViewerBible.Capture = True
                     hCaptureWnd = GetCapture()
                     HtmlViewerBible.Capture = False
-                    ' GetWindow with 5 is GW_CHILD in Win32. Taking it twice reaches the first
+                    ' Taking GetWindow's GW_CHILD twice reaches the first
                     ' child of the first child, and that grandchild handle is what IsSelected
                     ' receives. If no tab case matches, hHtmlWnd stays zero.
-                    hHtmlWnd = GetWindow(hCaptureWnd, 5)
-                    hHtmlWnd = GetWindow(hHtmlWnd, 5)
+                    hHtmlWnd = GetWindow(hCaptureWnd, GW_CHILD)
+                    hHtmlWnd = GetWindow(hHtmlWnd, GW_CHILD)
                 End If
             Case TabControlResources.TabPages.IndexOf(TabPageCommentary)
                 If Environment.OSVersion.Version.Major < 5 Then
@@ -479,8 +479,8 @@ Partial Public Class MainForm
                     HtmlViewerCommentary.Capture = True
                     hCaptureWnd = GetCapture()
                     HtmlViewerCommentary.Capture = False
-                    hHtmlWnd = GetWindow(hCaptureWnd, 5)
-                    hHtmlWnd = GetWindow(hHtmlWnd, 5)
+                    hHtmlWnd = GetWindow(hCaptureWnd, GW_CHILD)
+                    hHtmlWnd = GetWindow(hHtmlWnd, GW_CHILD)
                 End If
             Case TabControlResources.TabPages.IndexOf(TabPageDictionary)
                 If Environment.OSVersion.Version.Major < 5 Then
@@ -489,8 +489,8 @@ Partial Public Class MainForm
                     HtmlViewerDictionary.Capture = True
                     hCaptureWnd = GetCapture()
                     HtmlViewerDictionary.Capture = False
-                    hHtmlWnd = GetWindow(hCaptureWnd, 5)
-                    hHtmlWnd = GetWindow(hHtmlWnd, 5)
+                    hHtmlWnd = GetWindow(hCaptureWnd, GW_CHILD)
+                    hHtmlWnd = GetWindow(hHtmlWnd, GW_CHILD)
                 End If
         End Select
 
@@ -502,7 +502,7 @@ Partial Public Class MainForm
             bClipboardData = OpenClipboard(IntPtr.Zero)
             ' Format 13 is CF_UNICODETEXT in Win32. Only whether the handle is non-zero is used,
             ' and that test runs after the clipboard is closed. The handle itself is never read.
-            Dim hClipboardData As IntPtr = GetClipboardData(13)
+            Dim hClipboardData As IntPtr = GetClipboardData(CF_UNICODETEXT)
             bClipboardData = CloseClipboard()
             ' IIf returns Object, which is converted to Boolean on assignment. The OpenClipboard
             ' and CloseClipboard results stored in bClipboardData just before are overwritten and

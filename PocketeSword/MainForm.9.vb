@@ -168,12 +168,12 @@ Partial Public Class MainForm
                 ' The same GetWindow step is applied three times to the captured handle, and the
                 ' message goes to the window reached at that depth rather than to the editor's own
                 ' handle.
-                hWndContent = GetWindow(hWndCapture, 5)
-                hWndContent = GetWindow(hWndContent, 5)
-                hWndContent = GetWindow(hWndContent, 5)
-                ' UpKeyPress sends the same message and differs only in this third argument (3
-                ' here, 2 there).
-                SendMessage(hWndContent, 277, 3, 0)
+                hWndContent = GetWindow(hWndCapture, GW_CHILD)
+                hWndContent = GetWindow(hWndContent, GW_CHILD)
+                hWndContent = GetWindow(hWndContent, GW_CHILD)
+                ' UpKeyPress sends the same message and differs only in this third argument
+                ' (SB_PAGEDOWN here, SB_PAGEUP there).
+                SendMessage(hWndContent, WM_VSCROLL, SB_PAGEDOWN, 0)
         End Select
 
     End Sub
@@ -236,10 +236,10 @@ Partial Public Class MainForm
                 RichInkEditor.Capture = True
                 hWndCapture = GetCapture()
                 RichInkEditor.Capture = False
-                hWndContent = GetWindow(hWndCapture, 5)
-                hWndContent = GetWindow(hWndContent, 5)
-                hWndContent = GetWindow(hWndContent, 5)
-                SendMessage(hWndContent, 277, 2, 0)
+                hWndContent = GetWindow(hWndCapture, GW_CHILD)
+                hWndContent = GetWindow(hWndContent, GW_CHILD)
+                hWndContent = GetWindow(hWndContent, GW_CHILD)
+                SendMessage(hWndContent, WM_VSCROLL, SB_PAGEUP, 0)
         End Select
 
     End Sub

@@ -131,7 +131,7 @@ Partial Module MainModule
             Return CopyToClipboard
         End If
 
-        hMem = LocalAlloc(&H40, (sText.Length + 1) * 2)
+        hMem = LocalAlloc(LPTR, (sText.Length + 1) * 2)
 
         If hMem.ToInt32() = 0 Then
             Return CopyToClipboard

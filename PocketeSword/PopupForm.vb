@@ -148,7 +148,7 @@ Public Class PopupForm
 
         If Environment.OSVersion.Version.Major < 5 Then
             OpenClipboard(0)
-            Dim hClipMem As IntPtr = GetClipboardData(13)  'CF_UNICODETEXT
+            Dim hClipMem As IntPtr = GetClipboardData(CF_UNICODETEXT)
             CloseClipboard()
             bSelected = IIf(hClipMem.ToInt32 = 0, False, True)
         Else

@@ -221,7 +221,7 @@ Public Class ReadingForm
 
         If Environment.OSVersion.Version.Major < 5 Then
             bCopyable = OpenClipboard(IntPtr.Zero)
-            hClipboard = GetClipboardData(13)
+            hClipboard = GetClipboardData(CF_UNICODETEXT)
             bCopyable = CloseClipboard()
             bCopyable = CBool(IIf(hClipboard.ToInt32() <> 0, True, False))
         Else

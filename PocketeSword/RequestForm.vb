@@ -139,7 +139,7 @@ Public Class RequestForm
         Me.TextBoxPrayer.Capture = True
         Dim hWnd As IntPtr = GetCapture()
         Me.TextBoxPrayer.Capture = False
-        SendMessage(hWnd, &H301, 0, 0)
+        SendMessage(hWnd, WM_COPY, 0, 0)
 
     End Sub
 
@@ -150,7 +150,7 @@ Public Class RequestForm
         Me.TextBoxPrayer.Capture = True
         Dim hWnd As IntPtr = GetCapture()
         Me.TextBoxPrayer.Capture = False
-        SendMessage(hWnd, &H300, 0, 0)
+        SendMessage(hWnd, WM_CUT, 0, 0)
 
     End Sub
 
@@ -161,7 +161,7 @@ Public Class RequestForm
         Me.TextBoxPrayer.Capture = True
         Dim hWnd As IntPtr = GetCapture()
         Me.TextBoxPrayer.Capture = False
-        SendMessage(hWnd, &H302, 0, 0)
+        SendMessage(hWnd, WM_PASTE, 0, 0)
 
     End Sub
 
@@ -180,7 +180,7 @@ Public Class RequestForm
         Me.TextBoxPrayer.Capture = True
         Dim hWnd As IntPtr = GetCapture()
         Me.TextBoxPrayer.Capture = False
-        SendMessage(hWnd, &H304, 0, 0)
+        SendMessage(hWnd, WM_UNDO, 0, 0)
 
     End Sub
 
