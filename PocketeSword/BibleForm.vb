@@ -149,9 +149,13 @@ Public Class BibleForm
         ' At scaler 1 this draws a one-pixel line at y=24. Otherwise it fills a band g_nResScaler
         ' thick, so at scaler 2 it is 2 pixels at y=48.
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
 
     End Sub
@@ -161,9 +165,13 @@ Public Class BibleForm
         On Error Resume Next
 
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
 
     End Sub
