@@ -31,7 +31,9 @@ Partial Public Class CompareForm
   Private Sub CompareForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
     ' Separator at y 24 sits under the 20-pixel buttons (y 2 to 22) and above the list starting at
     ' y 28.
-    e.Graphics.DrawLine(New Pen(System.Drawing.Color.Black), 0, 24, 240, 24)
+    Using separatorPen As New Pen(System.Drawing.Color.Black)
+      e.Graphics.DrawLine(separatorPen, 0, 24, 240, 24)
+    End Using
   End Sub
 
   Private Sub PictureButtonCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
