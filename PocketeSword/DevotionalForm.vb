@@ -69,9 +69,13 @@ Partial Public Class DevotionalForm
         ' The separator under the header is one pixel at y 24 at a scaler of 1. Otherwise it is
         ' g_nResScaler pixels thick, for example 2 pixels at y 48.
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New System.Drawing.Pen(System.Drawing.Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New System.Drawing.Pen(System.Drawing.Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
     End Sub
 
