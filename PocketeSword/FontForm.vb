@@ -56,23 +56,31 @@ Public Class FontForm
 
     Private Sub FontForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         On Error Resume Next
+        Dim penBlack As New Pen(Color.Black)
+        Dim penGray As New Pen(Color.DarkGray)
+        Dim brushBlack As New SolidBrush(Color.Black)
+        Dim brushGray As New SolidBrush(Color.DarkGray)
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            e.Graphics.DrawLine(penBlack, 0, 24, Me.Width, 24)
         Else
             ' Rules scale in thickness as well as position; at scale 2, this fills y=48 to 49.
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            e.Graphics.FillRectangle(brushBlack, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
         End If
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.DarkGray), 0, 72, Me.Width, 72)
+            e.Graphics.DrawLine(penGray, 0, 72, Me.Width, 72)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.DarkGray), 0, 72 * g_nResScaler, Me.Width, g_nResScaler)
+            e.Graphics.FillRectangle(brushGray, 0, 72 * g_nResScaler, Me.Width, g_nResScaler)
         End If
         If g_nResScaler = 1 Then
             ' This rule sits in the gap between the Latin and Chinese rows.
-            e.Graphics.DrawLine(New Pen(Color.DarkGray), 0, 148, Me.Width, 148)
+            e.Graphics.DrawLine(penGray, 0, 148, Me.Width, 148)
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.DarkGray), 0, 148 * g_nResScaler, Me.Width, g_nResScaler)
+            e.Graphics.FillRectangle(brushGray, 0, 148 * g_nResScaler, Me.Width, g_nResScaler)
         End If
+        penBlack.Dispose()
+        penGray.Dispose()
+        brushBlack.Dispose()
+        brushGray.Dispose()
     End Sub
 
     Private Sub PictureButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
