@@ -10,10 +10,12 @@ Public Class FormatForm
             ' draw header line
             Dim linePen As New Pen(Color.Black)
             e.Graphics.DrawLine(linePen, 0, 24, Me.Width, 24)
+            linePen.Dispose()
         Else
             ' draw header line
             Dim lineBrush As New SolidBrush(Color.Black)
             e.Graphics.FillRectangle(lineBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            lineBrush.Dispose()
         End If
 
     End Sub
