@@ -97,26 +97,28 @@ Public Class HighlightForm
     ''' </summary>
     Private Sub HighlightForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         Dim nButHeight As Integer
+        Dim oPen As Pen
+        Dim oBrush As SolidBrush
 
         On Error Resume Next
         ' At scale 1 a one-pixel line; otherwise a filled strip one scale unit tall, so the rule
         ' thickens with the scale.
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            oPen = New Pen(Color.Black) : e.Graphics.DrawLine(oPen, 0, 24, Me.Width, 24) : oPen.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            oBrush = New SolidBrush(Color.Black) : e.Graphics.FillRectangle(oBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler) : oBrush.Dispose()
         End If
         nButHeight = (ClientSize.Height - 32 * g_nResScaler - 4 * g_nResScaler * 9) \ 10   '40 = height of top label + 8 line + bottom = 32
         ' Bars start right of the radio column at x 24 and leave a 4-unit right margin.
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 255, 153)), 24 * g_nResScaler, 28 * g_nResScaler, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(204, 255, 153)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler), Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(153, 255, 204)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 2, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(153, 255, 255)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 3, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(153, 204, 225)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 4, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(204, 204, 255)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 5, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 204, 255)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 6, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 204, 204)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 7, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
-        e.Graphics.FillRectangle(New SolidBrush(Color.FromArgb(255, 204, 153)), 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 8, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight)
+        oBrush = New SolidBrush(Color.FromArgb(255, 255, 153)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(204, 255, 153)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler), Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(153, 255, 204)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 2, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(153, 255, 255)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 3, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(153, 204, 225)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 4, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(204, 204, 255)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 5, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(255, 204, 255)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 6, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(255, 204, 204)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 7, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
+        oBrush = New SolidBrush(Color.FromArgb(255, 204, 153)) : e.Graphics.FillRectangle(oBrush, 24 * g_nResScaler, 28 * g_nResScaler + (nButHeight + 4 * g_nResScaler) * 8, Me.ClientSize.Width - 28 * g_nResScaler, nButHeight) : oBrush.Dispose()
     End Sub
 
     ''' <summary>
