@@ -137,11 +137,15 @@ Public Class LetterForm
         On Error Resume Next
         If g_nResScaler = 1 Then
             ' At scaler 1 a single-pixel line is drawn under the title label at y 24.
-            e.Graphics.DrawLine(New System.Drawing.Pen(System.Drawing.Color.Black), 0, 24, Me.Width, 24)
+            Dim oPen As New System.Drawing.Pen(System.Drawing.Color.Black)
+            e.Graphics.DrawLine(oPen, 0, 24, Me.Width, 24)
+            oPen.Dispose()
         Else
             ' At higher scalers a filled band is drawn instead, so the line thickness grows with
             ' the scaler. At scaler 2 it is a 2-pixel band at y 48.
-            e.Graphics.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim oBrush As New System.Drawing.SolidBrush(System.Drawing.Color.Black)
+            e.Graphics.FillRectangle(oBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            oBrush.Dispose()
         End If
     End Sub
 
