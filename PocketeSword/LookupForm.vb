@@ -49,9 +49,13 @@ Public Class LookupForm
         If (g_nResScaler = 1) Then
             ' At scaler 1 the separator is a one-pixel line at y 24. Otherwise it is a filled band
             ' g_nResScaler pixels thick at 24 * g_nResScaler, so it thickens with the screen.
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushBand As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushBand, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushBand.Dispose()
         End If
     End Sub
 
