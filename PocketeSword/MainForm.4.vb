@@ -113,7 +113,9 @@ Partial Public Class MainForm
         ' replaced. If Read returns 0, an empty file is left behind.
         If Not File.Exists(g_sAppPath & "\note.jpg") Then
             oStream = New FileStream(g_sAppPath & "\note.jpg", FileMode.Create, FileAccess.Write)
-            nResource = Assembly.GetExecutingAssembly.GetManifestResourceStream("Pocket_e_Sword.note.jpg").Read(Buffer, 0, Buffer.Length)
+            Dim ResourceStream As Stream = Assembly.GetExecutingAssembly.GetManifestResourceStream("Pocket_e_Sword.note.jpg")
+            nResource = ResourceStream.Read(Buffer, 0, Buffer.Length)
+            ResourceStream.Close()
             If nResource > 0 Then oStream.Write(Buffer, 0, nResource)
             oStream.Close()
         End If
