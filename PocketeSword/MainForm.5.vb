@@ -446,12 +446,14 @@ Partial Public Class MainForm
     Private Sub ContextMenuPopupHtml_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenuPopupHtml.Popup
         On Error Resume Next
 
-        ' Opening this menu always empties the clipboard, whatever the OS version. Below version 5
+        ' Opening this menu empties the clipboard only below OS version 5, where
         ' this makes the later check meaningful: any text found there afterwards can only have
         ' come from CopySelection, not from an earlier copy.
-        OpenClipboard(IntPtr.Zero)
-        EmptyClipboard()
-        CloseClipboard()
+        If Environment.OSVersion.Version.Major < 5 Then
+            OpenClipboard(IntPtr.Zero)
+            EmptyClipboard()
+            CloseClipboard()
+        End If
 
         Dim hCaptureWnd As IntPtr
         Dim hHtmlWnd As IntPtr
