@@ -283,6 +283,7 @@ Partial Public Class MainForm
             FillFilesComboBox(ComboBoxFiles)
             ComboBoxFiles.Text = Path.GetFileNameWithoutExtension(g_sNoteFilename)
         End If
+        ofdOpen.Dispose()
     End Sub
 
     Private Sub PictureButtonFileSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
