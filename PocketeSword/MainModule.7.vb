@@ -106,6 +106,10 @@ RetryParallel1:
                 ' no verse was half-built, one placeholder row with ID 1 says why the translation
                 ' lacks this book. For a book ID outside 1 to 73 its Title stays unset.
                 If SqlCeExceptionTryAgain(ex) Then
+                    If Not oReader Is Nothing Then oReader.Close()
+                    If Not oConnection Is Nothing Then oConnection.Close()
+                    items1.Clear()
+                    oHtml.Remove(0, oHtml.Length)
                     'Try it again
                     GoTo RetryParallel1
                 ElseIf oHtml.Length = 0 Then
@@ -184,6 +188,10 @@ RetryParallel2:
                     Loop
                 Catch ex As Exception
                     If SqlCeExceptionTryAgain(ex) Then
+                        If Not oReader Is Nothing Then oReader.Close()
+                        If Not oConnection Is Nothing Then oConnection.Close()
+                        items2.Clear()
+                        oHtml.Remove(0, oHtml.Length)
                         'Try it again
                         GoTo RetryParallel2
                     ElseIf oHtml.Length = 0 Then
@@ -263,6 +271,10 @@ RetryParallel3:
                     Loop
                 Catch ex As Exception
                     If SqlCeExceptionTryAgain(ex) Then
+                        If Not oReader Is Nothing Then oReader.Close()
+                        If Not oConnection Is Nothing Then oConnection.Close()
+                        items3.Clear()
+                        oHtml.Remove(0, oHtml.Length)
                         'Try it again
                         GoTo RetryParallel3
                     ElseIf oHtml.Length = 0 Then
@@ -342,6 +354,10 @@ RetryParallel4:
                     Loop
                 Catch ex As Exception
                     If SqlCeExceptionTryAgain(ex) Then
+                        If Not oReader Is Nothing Then oReader.Close()
+                        If Not oConnection Is Nothing Then oConnection.Close()
+                        items4.Clear()
+                        oHtml.Remove(0, oHtml.Length)
                         'Try it again
                         GoTo RetryParallel4
                     ElseIf oHtml.Length = 0 Then
@@ -543,6 +559,9 @@ RetryPopup:
                 Loop
             Catch ex As Exception
                 If SqlCeExceptionTryAgain(ex) Then
+                    If Not oReader Is Nothing Then oReader.Close()
+                    If Not oConnection Is Nothing Then oConnection.Close()
+                    oHtml.Remove(0, oHtml.Length)
                     'Try it again
                     GoTo RetryPopup
                 ElseIf oHtml.Length = 0 Then
