@@ -347,6 +347,7 @@ Partial Module MainModule
     On Error Resume Next
 
     For Each sError In errorCollection
+      bldErrorMessage.Length = 0
       ' Collect all error information into a string.
       bldErrorMessage.Append(("Error Code: " + sError.HResult.ToString("X")))
       bldErrorMessage.Append((ControlChars.CrLf + "Message : " + sError.Message))
@@ -462,6 +463,11 @@ Partial Module MainModule
       While True
         '' Attempt to open a connection to the selected bible module
         Try
+          If Not oReader Is Nothing Then oReader.Dispose()
+          If Not oCommand Is Nothing Then oCommand.Dispose()
+          If Not oConnection Is Nothing Then oConnection.Dispose()
+          oReader = Nothing
+          oCommand = Nothing
           oConnection = New SqlCeConnection(sConnection)
           oConnection.Open()
 
