@@ -53,7 +53,7 @@ Public Class PictureButton
 
         If (pressed = True) Then
             ' The black left outside this 1-pixel inset forms the pressed border.
-            tempGraphics.FillRectangle(New SolidBrush(Color.White), 1, 1, ClientSize.Width - 2, ClientSize.Height - 2)
+            tempGraphics.FillRectangle(Brushes.White, 1, 1, ClientSize.Width - 2, ClientSize.Height - 2)
 
             ' With no pressed icon, the normal icon is drawn on the white face.
             If (Not (pressedImg) Is Nothing) Then
@@ -64,10 +64,12 @@ Public Class PictureButton
             End If
 
             'draw a black rectangle on the temporary bitmap
-            tempGraphics.DrawRectangle(New Pen(Color.Black), 0, 0, ClientSize.Width, ClientSize.Height)
+            tempGraphics.DrawRectangle(Pens.Black, 0, 0, ClientSize.Width, ClientSize.Height)
         Else
             'draw the background
-            tempGraphics.FillRectangle(New SolidBrush(Parent.BackColor), 0, 0, ClientSize.Width, ClientSize.Height)
+            Dim backBrush As New SolidBrush(Parent.BackColor)
+            tempGraphics.FillRectangle(backBrush, 0, 0, ClientSize.Width, ClientSize.Height)
+            backBrush.Dispose()
 
             'draw the background image
             tempGraphics.DrawIcon(backgroundImg, 2 * g_nResScaler, 2 * g_nResScaler)
@@ -75,6 +77,8 @@ Public Class PictureButton
 
         'draw the temporary bitmap onto the surface of the custom control
         e.Graphics.DrawImage(tempBitmap, 0, 0)
+        tempGraphics.Dispose()
+        tempBitmap.Dispose()
 
     End Sub
 
