@@ -61,11 +61,15 @@ Public Class PopupForm
         On Error Resume Next
 
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
             ' DrawLine draws only one pixel wide, so scaled screens fill a rectangle as thick as
             ' the scale instead. With a scaler of 2, that is a 2-pixel bar at y 48.
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, 1 * g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, 1 * g_nResScaler)
+            brushLine.Dispose()
         End If
 
     End Sub
@@ -175,6 +179,7 @@ Public Class PopupForm
         ' The nested popup is created once and reused for every link. Because it is shown modally,
         ' only one nested level is open at a time.
         If FormPopup2 Is Nothing Then FormPopup2 = New PopupForm
+        Dim nOuterPopupType As PopupTypes = g_PopupType
 
         ' A colon at position 5 or later marks a Bible reference and anything else is treated as a
         ' Strong's key. For example, "Gen_1:1" has its colon at position 6, so it opens as a
@@ -239,6 +244,7 @@ Public Class PopupForm
         FormPopup.Text = ""
         FormPopup2.Text = "Pocket e-Sword"
         FormPopup2.ShowDialog()
+        g_PopupType = nOuterPopupType
 
     End Sub
 

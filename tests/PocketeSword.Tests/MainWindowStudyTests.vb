@@ -55,6 +55,32 @@ Public Class MainWindowStudyTests
     End Sub
 
     <Fact>
+    Public Sub StrongsPopupStillSwitchesDictionaryAfterAPopupOverItCloses()
+        MakeDictionary(m_sFolder, "TSD", True, "H7225", "reshith, the start. <link>Gen_1:1</link>")
+        Dim oMain As MainForm = StartWithModules()
+        ShowTab(oMain, oMain.TabPageCommentary)
+        FollowLink(oMain.HtmlViewerCommentary, "Gen_1:1", 0)
+        Dim sTo As String = Nothing, sShown As String = Nothing
+        WhenShown(Of PopupForm)(Sub(f)
+                                    Dim oTimer As New Timer With {.Interval = 20}
+                                    AddHandler oTimer.Tick, Sub()
+                                                                If FormPopup2 IsNot Nothing AndAlso FormPopup2.Visible Then
+                                                                    oTimer.Stop()
+                                                                    Tap(PictureButtons(FormPopup2)(1))
+                                                                End If
+                                                            End Sub
+                                    oTimer.Start()
+                                    ClickLink(f.HtmlViewerPopup, "Gen_1:1")
+                                    sTo = If(f.ComboBoxResources.Text = "SGD", "TSD", "SGD")
+                                    f.ComboBoxResources.SelectedIndex = f.ComboBoxResources.FindStringExact(sTo)
+                                    sShown = Shown(f.HtmlViewerPopup)
+                                    Tap(PictureButtons(f)(1))
+                                End Sub)
+        ClickLink(oMain.HtmlViewerBible, "H7225")
+        Assert.Contains(If(sTo = "TSD", "reshith, the start", "beginning, first"), sShown)
+    End Sub
+
+    <Fact>
     Public Sub BackAndForwardWalkTheTrailAndTheirListsJumpInIt()
         Dim oMain As MainForm = StartWithModules()
         ShowTab(oMain, oMain.TabPageCommentary)
