@@ -52,9 +52,13 @@ Public Class PositionForm
     Private Sub PositionForm_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         On Error Resume Next
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim objPen As New Pen(Color.Black)
+            e.Graphics.DrawLine(objPen, 0, 24, Me.Width, 24)
+            objPen.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Width, g_nResScaler)
+            Dim objBrush As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(objBrush, 0, 24 * g_nResScaler, Width, g_nResScaler)
+            objBrush.Dispose()
         End If
     End Sub
 
