@@ -51,9 +51,13 @@ Public Class ReferenceForm
         ' 28). On scaled screens a filled bar g_nResScaler thick keeps the same visual weight as
         ' the single-pixel line.
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim oPen As New Pen(Color.Black)
+            e.Graphics.DrawLine(oPen, 0, 24, Me.Width, 24)
+            oPen.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim oBrush As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(oBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            oBrush.Dispose()
         End If
     End Sub
 
