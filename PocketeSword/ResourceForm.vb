@@ -44,9 +44,13 @@ Public Class ResourceForm
             ' At scale 1 this is a 1-pixel line at y=24. At larger scales a filled band
             ' g_nResScaler pixels thick keeps the line in proportion, e.g. a 2-pixel band at y=48
             ' when the scaler is 2.
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Using penLine As New Pen(Color.Black)
+                e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            End Using
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Using brushLine As New SolidBrush(Color.Black)
+                e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            End Using
         End If
 
     End Sub
