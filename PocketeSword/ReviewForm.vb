@@ -46,9 +46,13 @@ Public Class ReviewForm
     Private Sub ReviewForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         On Error Resume Next
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim oPen As New Pen(Color.Black)
+            e.Graphics.DrawLine(oPen, 0, 24, Me.Width, 24)
+            oPen.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim oBrush As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(oBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            oBrush.Dispose()
         End If
     End Sub
 
