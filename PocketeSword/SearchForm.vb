@@ -75,9 +75,13 @@ Public Class SearchForm
         ' The separator under the title row is one pixel at scale 1. Scaled screens fill a
         ' rectangle one scale unit tall, so at scale 2 it is 2 pixels high at y 48.
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim oPen As New Pen(Color.Black)
+            e.Graphics.DrawLine(oPen, 0, 24, Me.Width, 24)
+            oPen.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim oBrush As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(oBrush, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            oBrush.Dispose()
         End If
 
     End Sub
@@ -770,6 +774,14 @@ NextRecord:
                 Catch ex As Exception
 
                     If SqlCeExceptionTryAgain(ex) = True Then
+                        If Not srReader Is Nothing Then srReader.Dispose()
+                        If Not sdCommand Is Nothing Then sdCommand.Dispose()
+                        If Not scConnection Is Nothing Then scConnection.Dispose()
+                        srReader = Nothing
+                        sdCommand = Nothing
+                        scConnection = Nothing
+                        SearchList = New SearchesCollection
+                        Me.ListBoxSearch.Items.Clear()
                         Continue Do
                     Else
                         Exit Do
@@ -808,9 +820,9 @@ NextRecord:
         On Error Resume Next
 
         ' Padding the text with spaces lets \W match at the very start and end. "love" then
-        ' matches "God is love" but not "beloved". The phrase or word is placed in the pattern as
-        ' given, so its characters keep their regex meaning.
-        Dim oRegex As New Regex("\W" & sPhrase & "\W", RegexOptions.IgnoreCase)
+        ' matches "God is love" but not "beloved". The phrase or word is escaped before it is
+        ' placed in the pattern, so its characters match literally.
+        Dim oRegex As New Regex("\W" & Regex.Escape(sPhrase) & "\W", RegexOptions.IgnoreCase)
         Dim oMatch As Match = oRegex.Match(" " & sText & " ")
 
         Return oMatch.Success
@@ -840,7 +852,7 @@ NextRecord:
         On Error Resume Next
 
         'Use regular expressions
-        Dim oRegex As New Regex("\W" & sWord & "\W", RegexOptions.IgnoreCase)
+        Dim oRegex As New Regex("\W" & Regex.Escape(sWord) & "\W", RegexOptions.IgnoreCase)
         Dim oMatch As Match = oRegex.Match(" " & sText & " ")
 
         Return oMatch.Success

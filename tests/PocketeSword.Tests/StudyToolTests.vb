@@ -11,6 +11,7 @@ Public Class StudyToolTests
             43, 3, 16, "For God so loved the world, that he gave his only begotten Son",
             43, 3, 17, "For God sent not his Son into the world to condemn the world",
             43, 4, 1, "When therefore the Lord knew how the Pharisees had heard",
+            43, 4, 2, "(Though Jesus himself baptized not, but his disciples,)",
             62, 4, 8, "He that loveth not knoweth not God; for God is love.")
         Return Start(sFolder)
     End Function
@@ -62,6 +63,8 @@ Public Class StudyToolTests
     <InlineData("heaven love", "Any", False, "", "Bible", "Gen 1:1, 1Jn 4:8")>
     <InlineData("God is love", "Phrase", False, "", "Bible", "1Jn 4:8")>
     <InlineData("loved world", "Phrase", False, "", "Bible", "")>
+    <InlineData("(Though Jesus", "Phrase", False, "", "Bible", "Joh 4:2")>
+    <InlineData("disciples,)", "All", False, "", "Bible", "Joh 4:2")>
     <InlineData("world", "All", False, "condemn", "Bible", "Joh 3:16")>
     <InlineData("God", "Any", False, "condemn heaven", "Bible", "Joh 3:16, 1Jn 4:8")>
     <InlineData("God", "All", False, "", "Old", "Gen 1:1")>
