@@ -168,7 +168,7 @@ Module StringModule
         Dim nCount As Integer
         Dim bFind As Boolean
 
-        If FindLength = 0 Then Err.Raise(5)
+        If FindLength = 0 Then Err.Raise(5) : Return source
         If (Start < 1) Then Start = 1
         Pos = Start
 
@@ -421,9 +421,9 @@ Module StringModule
         If bPartial Then
             oRegEx = System.Text.RegularExpressions.Regex.Matches(sText, sWord, System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Else
-            ' The leading space lets a word at the start of the text match. The \W on each side
-            ' needs a non-word character around the word.
-            oRegEx = System.Text.RegularExpressions.Regex.Matches(" " & sText, "\W" & sWord & "\W", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+            ' The spaces added on each side let a word at the start or end of the text match. The
+            ' lookarounds need a non-word character around the word without consuming it.
+            oRegEx = System.Text.RegularExpressions.Regex.Matches(" " & sText & " ", "(?<=\W)" & sWord & "(?=\W)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         End If
         nCount = oRegEx.Count
         Return (nCount)
