@@ -105,14 +105,22 @@ Partial Public Class BookmarksForm
 		On Error Resume Next
 
 		If g_nResScaler = 1 Then
-			e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+			Dim penLine As New Pen(Color.Black)
+			e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+			penLine.Dispose()
 		Else
-			e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+			Dim brushLine As New SolidBrush(Color.Black)
+			e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+			brushLine.Dispose()
 		End If
 		If g_nResScaler = 1 Then
-			e.Graphics.DrawLine(New Pen(Color.DarkGray), 0, 52, Me.Width, 52)
+			Dim penLine As New Pen(Color.DarkGray)
+			e.Graphics.DrawLine(penLine, 0, 52, Me.Width, 52)
+			penLine.Dispose()
 		Else
-			e.Graphics.FillRectangle(New SolidBrush(Color.DarkGray), 0, 52 * g_nResScaler, Me.Width, g_nResScaler)
+			Dim brushLine As New SolidBrush(Color.DarkGray)
+			e.Graphics.FillRectangle(brushLine, 0, 52 * g_nResScaler, Me.Width, g_nResScaler)
+			brushLine.Dispose()
 		End If
 
 	End Sub

@@ -45,9 +45,13 @@ Public Class MemorizeForm
     Private Sub MemorizeForm_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles MyBase.Paint
         On Error Resume Next
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New System.Drawing.Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New System.Drawing.Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(System.Drawing.Color.Black), 0, 24 * g_nResScaler, Me.Width, 1 * g_nResScaler)
+            Dim brushLine As New SolidBrush(System.Drawing.Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, 1 * g_nResScaler)
+            brushLine.Dispose()
         End If
 
     End Sub

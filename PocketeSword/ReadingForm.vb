@@ -94,14 +94,22 @@ Public Class ReadingForm
         On Error Resume Next
 
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.DarkGray), 0, 52, Me.Width, 52)
+            Dim penLine As New Pen(Color.DarkGray)
+            e.Graphics.DrawLine(penLine, 0, 52, Me.Width, 52)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.DarkGray), 0, 52 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.DarkGray)
+            e.Graphics.FillRectangle(brushLine, 0, 52 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
     End Sub
 
@@ -307,12 +315,20 @@ Public Class ReadingForm
 
         nWidth = CType(((m_nReadingDay) / m_nMaxReadingDays) * PictureBoxReading.Width, Integer)
         If nWidth > PictureBoxReading.Width Then nWidth = PictureBoxReading.Width
-        If nWidth > 0 Then e.Graphics.FillRectangle(New SolidBrush(Color.LightGray), 0, 1, nWidth, PictureBoxReading.Height - 2)
-        e.Graphics.DrawRectangle(New Pen(Color.Black), 0, 0, PictureBoxReading.Width - 1, PictureBoxReading.Height - 1)
+        Dim brushDone As New SolidBrush(Color.LightGray)
+        Dim penBlack As New Pen(Color.Black)
+        Dim brushBlack As New SolidBrush(Color.Black)
+        Dim fontDays As New Font("Tahoma", 9.0!, FontStyle.Regular)
+        If nWidth > 0 Then e.Graphics.FillRectangle(brushDone, 0, 1, nWidth, PictureBoxReading.Height - 2)
+        e.Graphics.DrawRectangle(penBlack, 0, 0, PictureBoxReading.Width - 1, PictureBoxReading.Height - 1)
 
         sDays = CStr(m_nReadingDay) & " of " & CStr(m_nMaxReadingDays)
-        o = e.Graphics.MeasureString(sDays, New Font("Tahoma", 9.0!, FontStyle.Regular))
-        e.Graphics.DrawString(sDays, New Font("Tahoma", 9.0!, FontStyle.Regular), New SolidBrush(Color.Black), CType(CLng(PictureBoxReading.Width - o.Width) \ 2, Single), 2)
+        o = e.Graphics.MeasureString(sDays, fontDays)
+        e.Graphics.DrawString(sDays, fontDays, brushBlack, CType(CLng(PictureBoxReading.Width - o.Width) \ 2, Single), 2)
+        brushDone.Dispose()
+        penBlack.Dispose()
+        brushBlack.Dispose()
+        fontDays.Dispose()
     End Sub
 
     Private Sub PictureButtonNext_Click(ByVal sender As Object, ByVal e As System.EventArgs)
