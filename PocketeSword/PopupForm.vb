@@ -128,12 +128,13 @@ Public Class PopupForm
 
         Const SELECT_CLIP_SCREEN As Long = 5
 
-        ' The clipboard is emptied first so that, on older systems, any CF_UNICODETEXT found after
-        ' CopySelection can only come from the current selection. Opening this menu therefore
-        ' discards whatever the user had on the clipboard.
-        Call OpenClipboard(0)
-        EmptyClipboard()
-        CloseClipboard()
+        ' On older systems the clipboard is emptied first so that any CF_UNICODETEXT found after
+        ' CopySelection can only come from the current selection.
+        If Environment.OSVersion.Version.Major < 5 Then
+            Call OpenClipboard(0)
+            EmptyClipboard()
+            CloseClipboard()
+        End If
 
         Dim hObscureWnd, hWin As IntPtr
         Dim bSelected As Boolean
