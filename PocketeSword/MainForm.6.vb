@@ -662,6 +662,7 @@ Partial Public Class MainForm
             FillFilesComboBox(ComboBoxFiles)
             ComboBoxFiles.Text = System.IO.Path.GetFileNameWithoutExtension(g_sNoteFilename)
         End If
+        dlgFile.Dispose()
     End Sub
 
     Private Sub MenuItemEditorPaste_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuItemEditorPaste.Click
