@@ -368,6 +368,9 @@ Partial Public Class BookmarksForm
 
 				Catch exp As Exception
 					If SqlCeExceptionTryAgain(CType(exp, SqlCeException)) = True Then
+						If Not SqlReader Is Nothing Then SqlReader.Close()
+						If Not SqlCeConn Is Nothing Then SqlCeConn.Close()
+						ListViewBookmarks.Items.Clear()
 						Continue Do
 					End If
 

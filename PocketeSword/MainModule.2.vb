@@ -186,6 +186,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         Dim f As FileInfo = New FileInfo(sDatabase)
@@ -242,6 +243,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         Dim f As FileInfo = New FileInfo(sDatabase)
@@ -293,6 +295,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         Dim f As FileInfo = New FileInfo(sDatabase)
@@ -343,6 +346,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         Dim f As FileInfo = New FileInfo(sDatabase)
@@ -400,6 +404,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error building '" + sDatabase + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -457,6 +462,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         Dim f As FileInfo = New FileInfo(sDatabase)
@@ -499,6 +505,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error updating '" + g_sBookmarkFilename + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -544,6 +551,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error updating '" + g_sBookmarkFilename + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -589,6 +597,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error updating '" + g_sBookmarkFilename + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -635,6 +644,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error updating '" + g_sHighlightFilename + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -677,6 +687,7 @@ Partial Module MainModule
                     Exit Do
                 Catch sqlExcept As Exception
                     If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                        If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
                         MessageBox.Show("Error updating '" + g_sMemoryFilename + "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)

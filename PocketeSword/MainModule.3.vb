@@ -30,7 +30,10 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If Not (objConnection Is Nothing) Then objConnection.Close()
+                        Continue Do
+                    End If
                     MessageBox.Show("Error updating '" & g_sPrayerFilename & "'.", _
                         "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     Exit Do
@@ -72,7 +75,10 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If Not (objConnection Is Nothing) Then objConnection.Close()
+                        Continue Do
+                    End If
                     MessageBox.Show("Error updating '" & g_sVerseNoteFilename & "'.", _
                         "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     Exit Do
@@ -143,7 +149,10 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If Not (objConnection Is Nothing) Then objConnection.Close()
+                        Continue Do
+                    End If
                     MessageBox.Show("Error updating '" & g_sMemoryFilename & "'.", _
                         "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     Exit Do
@@ -196,7 +205,10 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If Not (objConnection Is Nothing) Then objConnection.Close()
+                        Continue Do
+                    End If
                     MessageBox.Show("Error updating '" & g_sPrayerFilename & "'.", _
                         "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                     Exit Do
@@ -277,7 +289,11 @@ Partial Module MainModule
                         End If 'objReader.Read
                         Exit Do
                     Catch eException As Exception
-                        If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                        If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                            If Not (objReader Is Nothing) Then objReader.Close()
+                            If Not (objConnection Is Nothing) Then objConnection.Close()
+                            Continue Do
+                        End If
                         MessageBox.Show("Error opening Bible module '" & sFilename & "'.", _
                             "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         Exit Do
@@ -358,7 +374,12 @@ Partial Module MainModule
                     End While 'objReader.Read
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then Continue Do
+                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If Not (objReader Is Nothing) Then objReader.Close()
+                        If Not (objConnection Is Nothing) Then objConnection.Close()
+                        objComboBox.Items.Clear()
+                        Continue Do
+                    End If
                     Exit Do
                 End Try
             Loop

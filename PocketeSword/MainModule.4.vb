@@ -279,6 +279,8 @@ DoCmtAgain:
 
 						If SqlCeExceptionTryAgain(objException) Then
 
+							If Not objDataReader Is Nothing Then objDataReader.Close()
+							If Not objConnection Is Nothing Then objConnection.Close()
 							GoTo DoCmtAgain
 
 						End If
@@ -410,6 +412,8 @@ DoDevAgain:
 
 						If SqlCeExceptionTryAgain(objException) Then
 
+							If Not objDataReader Is Nothing Then objDataReader.Close()
+							If Not objConnection Is Nothing Then objConnection.Close()
 							GoTo DoDevAgain
 
 						End If
@@ -555,6 +559,8 @@ DoDctAgain:
 
 						If SqlCeExceptionTryAgain(objException) Then
 
+							If Not objDataReader Is Nothing Then objDataReader.Close()
+							If Not objConnection Is Nothing Then objConnection.Close()
 							GoTo DoDctAgain
 
 						End If
@@ -700,6 +706,9 @@ DoTopicsAgain:
 
 			If SqlCeExceptionTryAgain(objException) Then
 
+				If Not objDataReader Is Nothing Then objDataReader.Close()
+				If Not objConnection Is Nothing Then objConnection.Close()
+				objComboBox.Items.Clear()
 				GoTo DoTopicsAgain
 
 			End If
@@ -891,6 +900,9 @@ DoVerseAgain:
 
 			If SqlCeExceptionTryAgain(objException) Then
 
+				If Not objDataReader Is Nothing Then objDataReader.Close()
+				If Not objConnection Is Nothing Then objConnection.Close()
+				objComboBox.Items.Clear()
 				GoTo DoVerseAgain
 
 			End If
@@ -991,6 +1003,9 @@ DoVerseAgain:
 
 			If SqlCeExceptionTryAgain(objException) Then
 
+				If Not objDataReader Is Nothing Then objDataReader.Close()
+				If Not objConnection Is Nothing Then objConnection.Close()
+				objListBox.Items.Clear()
 				GoTo DoVerseAgain
 
 			End If

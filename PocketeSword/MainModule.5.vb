@@ -182,7 +182,11 @@ Partial Module MainModule
                     End If
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(ex) Then Continue While
+                    If SqlCeExceptionTryAgain(ex) Then
+                        If oDataReader IsNot Nothing Then oDataReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        Continue While
+                    End If
                     MessageBox.Show("Error opening Bible module '" & oVolume.Path & "'.", _
                                     "Pocket lansaDex", MessageBoxButtons.OK, MessageBoxIcon.Error, _
                                     MessageBoxDefaultButton.Button1)
@@ -256,7 +260,12 @@ Partial Module MainModule
                     End While
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(ex) Then Continue While
+                    If SqlCeExceptionTryAgain(ex) Then
+                        If oDataReader IsNot Nothing Then oDataReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        Highlights.Clear()
+                        Continue While
+                    End If
                 End Try
                 Exit While
             End While
@@ -387,7 +396,12 @@ Partial Module MainModule
 
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(ex) Then Continue While
+                    If SqlCeExceptionTryAgain(ex) Then
+                        If oDataReader IsNot Nothing Then oDataReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        sb.Remove(0, sb.Length)
+                        Continue While
+                    End If
 
                     'Tell user if this bible is partial
                     If sb.Length = 0 Then
@@ -486,7 +500,12 @@ Partial Module MainModule
                     End While
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(ex) Then Continue While
+                    If SqlCeExceptionTryAgain(ex) Then
+                        If oDataReader IsNot Nothing Then oDataReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        VerseNotes.Clear()
+                        Continue While
+                    End If
                 End Try
                 Exit While
             End While
@@ -599,7 +618,11 @@ Partial Module MainModule
                     End If
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(ex) Then Continue While
+                    If SqlCeExceptionTryAgain(ex) Then
+                        If oDataReader IsNot Nothing Then oDataReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        Continue While
+                    End If
                     MessageBox.Show("Error opening commentary module '" & oVolume.Path & "'.", _
                                     "Pocket lansaDex", MessageBoxButtons.OK, MessageBoxIcon.Error, _
                                     MessageBoxDefaultButton.Button1)

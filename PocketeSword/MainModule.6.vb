@@ -81,6 +81,8 @@ Partial Module MainModule
                     Exit Do
                 Catch oEx As Exception
                     If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
                 End Try
 
             Loop
@@ -141,11 +143,13 @@ Partial Module MainModule
         Dim sxml As String
         Dim sLanguage As String
         Dim sBookTitle As String
+        Dim nLength As Integer
 
         For Each oBible As VolumeClass In Bibles
 
             If oBible.Compare Then
                 sConnect = "Persist Security Info=False; Data Source=" & oBible.Path & "; Password=" & oBible.Password & ";"
+                nLength = oReturn.Length
                 Try
                     Do
                         Try
@@ -181,6 +185,8 @@ Partial Module MainModule
                             Exit Do
                         Catch oEx As Exception
                             If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                            If oConn IsNot Nothing Then oConn.Close()
+                            oReturn.Length = nLength
                         End Try
 
                     Loop
@@ -277,6 +283,8 @@ Partial Module MainModule
                     Exit Do
                 Catch oEx As Exception
                     If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
                 End Try
 
             Loop
@@ -361,6 +369,8 @@ Partial Module MainModule
                         MessageBox.Show("Error opening dictionary module '" & oDictionary.Path & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
                         Exit Do
                     End If
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
                 End Try
 
             Loop
@@ -439,6 +449,8 @@ Partial Module MainModule
                     Exit Do
                 Catch oEx As Exception
                     If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
                 End Try
 
             Loop
@@ -567,6 +579,9 @@ Partial Module MainModule
                     Exit Do
                 Catch oEx As Exception
                     If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
+                    oReturn.Remove(0, oReturn.Length)
                 End Try
 
             Loop
@@ -638,6 +653,8 @@ Partial Module MainModule
                     Exit Do
                 Catch oEx As Exception
                     If Not SqlCeExceptionTryAgain(oEx) Then Exit Do
+                    If oData IsNot Nothing Then oData.Close()
+                    If oConn IsNot Nothing Then oConn.Close()
                 End Try
 
 

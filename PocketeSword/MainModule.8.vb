@@ -56,6 +56,8 @@ Partial Module MainModule
                     Exit Do
                 Catch ex
                     If SqlCeExceptionTryAgain(ex) Then
+                        If oReader IsNot Nothing Then oReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
                         ' Loop back up and try again
                     Else
                         Exit Do
@@ -183,6 +185,9 @@ Partial Module MainModule
                     Exit Do
                 Catch ex
                     If SqlCeExceptionTryAgain(ex) Then
+                        If oReader IsNot Nothing Then oReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
+                        sb.Remove(0, sb.Length)
                         ' Loop back up and try again
                     Else
                         If sb.Length = 0 Then
@@ -466,6 +471,8 @@ Partial Module MainModule
                     Exit Do
                 Catch ex
                     If SqlCeExceptionTryAgain(ex) Then
+                        If oReader IsNot Nothing Then oReader.Close()
+                        If oConnection IsNot Nothing Then oConnection.Close()
                         ' Loop back up and try again
                     Else
                         Exit Do
@@ -702,6 +709,7 @@ Partial Module MainModule
                     Exit Do
                 Catch ex
                     If SqlCeExceptionTryAgain(ex) Then
+                        If cn IsNot Nothing Then cn.Close()
                         ' Loop back up and try again
                     Else
                         Exit Do

@@ -189,6 +189,7 @@ retry:
         Catch ex As Exception
             SqlCeExceptionHandling(CType(ex, SqlCeException))
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sBookmarkFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -229,6 +230,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sBookmarkFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -266,6 +268,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sHighlightFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -303,6 +306,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sMemoryFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -340,6 +344,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sPrayerFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -377,6 +382,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
             MessageBox.Show("Error populating '" & g_sVerseNoteFilename & "'.", "Pocket e-Sword", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -476,6 +482,7 @@ retry:
             cm.ExecuteNonQuery()
         Catch ex As Exception
             If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
         Finally

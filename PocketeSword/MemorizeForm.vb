@@ -372,6 +372,10 @@ Public Class MemorizeForm
                     Exit While
                 Catch ex As Exception
                     If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                        If Not (srMemory Is Nothing) Then srMemory.Close()
+                        If Not (scntMemory Is Nothing) Then scntMemory.Close()
+                        Memorize.Clear()
+                        ListViewMemorize.Items.Clear()
                         Continue While
                     End If
                     Exit While

@@ -540,7 +540,10 @@ LetsGoBabyHeadToTheDoor:
                     Exit Do
                 Catch ex As Exception
                     If SqlCeExceptionTryAgain(ex) Then
-                        ' nothing.  loop again and retry the operation.
+                        If _objDataReader IsNot Nothing Then _objDataReader.Close()
+                        If _objConnection IsNot Nothing Then _objConnection.Close()
+                        ComboBoxMemoryVerses.Items.Clear()
+                        ' loop again and retry the operation.
                     Else
                         Exit Do ' unknown exception. bail.
                     End If

@@ -240,6 +240,9 @@ Partial Public Class PrayerForm
                     If Not SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
                         Exit Do
                     End If
+                    If Not dtr Is Nothing Then dtr.Close()
+                    If Not cnADOX Is Nothing Then cnADOX.Close()
+                    ListBoxPrayer.Items.Clear()
                     'try again
                 End Try
             Loop

@@ -518,6 +518,9 @@ Public Class ReadingForm
                     Exit Do
                 Catch oException As Exception
                     If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                        If Not oReader Is Nothing Then oReader.Close()
+                        If Not Cnxn Is Nothing Then Cnxn.Close()
+                        sbReading.Remove(0, sbReading.Length)
                         Continue Do
                     End If
                     Exit Do
@@ -570,6 +573,7 @@ Public Class ReadingForm
                     Exit Do
                 Catch oException As Exception
                     If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                        If Not Cnxn Is Nothing Then Cnxn.Close()
                         Continue Do
                     End If
                     Exit Do
@@ -619,6 +623,8 @@ Public Class ReadingForm
                     Exit Do
                 Catch oException As Exception
                     If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                        If Not oReader Is Nothing Then oReader.Close()
+                        If Not Cnxn Is Nothing Then Cnxn.Close()
                         Continue Do
                     End If
                     MessageBox.Show("Error loading '" & g_sReadingFilename & "'.", _

@@ -342,7 +342,12 @@ ConnectionErr:   ' try to connect to the database
         Catch oEx As Exception
 
             ' try to connect again if the exception allows it
-            If SqlCeExceptionTryAgain(CType(oEx, System.Data.SqlServerCe.SqlCeException)) = True Then GoTo ConnectionErr
+            If SqlCeExceptionTryAgain(CType(oEx, System.Data.SqlServerCe.SqlCeException)) = True Then
+                If Not sqldr Is Nothing Then sqldr.Close()
+                If Not sqlcon Is Nothing Then sqlcon.Close()
+                Me.ComboBoxRequests.Items.Clear()
+                GoTo ConnectionErr
+            End If
 
         Finally
 

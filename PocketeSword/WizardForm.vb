@@ -364,6 +364,7 @@ Public Class WizardForm
                 Catch sqlExcept As Exception
 
                     If SqlCeExceptionTryAgain(sqlExcept) Then
+                        If Not objConnection Is Nothing Then objConnection.Close()
                         Continue Do
                     End If
 
