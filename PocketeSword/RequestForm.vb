@@ -65,9 +65,13 @@ Public Class RequestForm
         On Error Resume Next
 
         If g_nResScaler = 1 Then
-            e.Graphics.DrawLine(New Pen(Color.Black), 0, 24, Me.Width, 24)
+            Dim penLine As New Pen(Color.Black)
+            e.Graphics.DrawLine(penLine, 0, 24, Me.Width, 24)
+            penLine.Dispose()
         Else
-            e.Graphics.FillRectangle(New SolidBrush(Color.Black), 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            Dim brushLine As New SolidBrush(Color.Black)
+            e.Graphics.FillRectangle(brushLine, 0, 24 * g_nResScaler, Me.Width, g_nResScaler)
+            brushLine.Dispose()
         End If
 
     End Sub
@@ -338,7 +342,12 @@ ConnectionErr:   ' try to connect to the database
         Catch oEx As Exception
 
             ' try to connect again if the exception allows it
-            If SqlCeExceptionTryAgain(CType(oEx, System.Data.SqlServerCe.SqlCeException)) = True Then GoTo ConnectionErr
+            If SqlCeExceptionTryAgain(CType(oEx, System.Data.SqlServerCe.SqlCeException)) = True Then
+                If Not sqldr Is Nothing Then sqldr.Close()
+                If Not sqlcon Is Nothing Then sqlcon.Close()
+                Me.ComboBoxRequests.Items.Clear()
+                GoTo ConnectionErr
+            End If
 
         Finally
 
