@@ -126,8 +126,6 @@ Public Class PopupForm
     Private Sub ContextMenuPopup_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenuPopup.Popup
         On Error Resume Next
 
-        Const SELECT_CLIP_SCREEN As Long = 5
-
         ' On older systems the clipboard is emptied first so that any CF_UNICODETEXT found after
         ' CopySelection can only come from the current selection.
         If Environment.OSVersion.Version.Major < 5 Then
@@ -136,19 +134,19 @@ Public Class PopupForm
             CloseClipboard()
         End If
 
-        Dim hObscureWnd, hWin As IntPtr
+        Dim hCaptureWnd, hWin As IntPtr
         Dim bSelected As Boolean
         If Environment.OSVersion.Version.Major < 5 Then
             Me.HtmlViewerPopup.CopySelection()
         Else
-            ' Setting Capture makes GetCapture return the viewer's window handle. GetWindow with 5
-            ' is then applied twice to step down two child levels to the inner window that holds
-            ' the selection.
+            ' Setting Capture makes GetCapture return the viewer's window handle. GetWindow with
+            ' GW_CHILD is then applied twice to step down two child levels to the inner window that
+            ' holds the selection.
             Me.HtmlViewerPopup.Capture = True
-            hObscureWnd = GetCapture()
+            hCaptureWnd = GetCapture()
             Me.HtmlViewerPopup.Capture = False
-            hWin = GetWindow(hObscureWnd, SELECT_CLIP_SCREEN)
-            hWin = GetWindow(hWin, SELECT_CLIP_SCREEN)
+            hWin = GetWindow(hCaptureWnd, GW_CHILD)
+            hWin = GetWindow(hWin, GW_CHILD)
         End If
 
         If Environment.OSVersion.Version.Major < 5 Then
@@ -252,16 +250,14 @@ Public Class PopupForm
     Private Sub MenuItemPopupCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MenuItemPopupCopy.Click
         On Error Resume Next
 
-        Const SELECT_CLIP_SCREEN As Long = 5
-
         If Environment.OSVersion.Version.Major < 5 Then
             Me.HtmlViewerPopup.CopySelection()
         Else
             Me.HtmlViewerPopup.Capture = True
-            Dim hObscureWnd As IntPtr = GetCapture()
+            Dim hCaptureWnd As IntPtr = GetCapture()
             Me.HtmlViewerPopup.Capture = False
-            Dim hWin As IntPtr = GetWindow(hObscureWnd, SELECT_CLIP_SCREEN)
-            hWin = GetWindow(hWin, SELECT_CLIP_SCREEN)
+            Dim hWin As IntPtr = GetWindow(hCaptureWnd, GW_CHILD)
+            hWin = GetWindow(hWin, GW_CHILD)
 
             SelectionToClipboard(hWin)
         End If
@@ -326,14 +322,12 @@ lExit:
     Private Sub SetFocusOnHtmlViewer(ByVal objHtmlViewer As Lantaro.Windows.Forms.HTMLViewer)
         On Error Resume Next
 
-        Const SELECT_CLIP_SCREEN As Long = 5
-        Const WM_SETFOCUS As Long = &H7
 
         objHtmlViewer.Capture = True
-        Dim hObscureWnd As IntPtr = GetCapture()
+        Dim hCaptureWnd As IntPtr = GetCapture()
         objHtmlViewer.Capture = False
-        Dim hWin As IntPtr = GetWindow(hObscureWnd, SELECT_CLIP_SCREEN)
-        hWin = GetWindow(hWin, SELECT_CLIP_SCREEN)
+        Dim hWin As IntPtr = GetWindow(hCaptureWnd, GW_CHILD)
+        hWin = GetWindow(hWin, GW_CHILD)
         ' Focus is sent straight to the inner window found by the capture trick, so the keys and
         ' selection act on the HTML content.
         SendMessage(hWin, WM_SETFOCUS, 0, 0)
