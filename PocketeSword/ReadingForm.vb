@@ -221,8 +221,8 @@ Public Class ReadingForm
             HtmlViewerReading.Capture = True
             hWndLayout = GetCapture()
             HtmlViewerReading.Capture = False
-            hWndPanel = GetWindow(hWndLayout, CType(5, UInt32)) ' GW_CHILD
-            hWndPanel = GetWindow(hWndPanel, CType(5, UInt32)) ' GW_CHILD
+            hWndPanel = GetWindow(hWndLayout, GW_CHILD)
+            hWndPanel = GetWindow(hWndPanel, GW_CHILD)
             ' save the selection to the clipboard
             SelectionToClipboard(hWndPanel)
         End If
@@ -294,8 +294,8 @@ Public Class ReadingForm
             HtmlViewerReading.Capture = True
             hWndLayout = GetCapture()
             HtmlViewerReading.Capture = False
-            hWndPanel = GetWindow(hWndLayout, CType(5, UInt32)) ' GW_CHILD
-            hWndPanel = GetWindow(hWndPanel, CType(5, UInt32)) ' GW_CHILD
+            hWndPanel = GetWindow(hWndLayout, GW_CHILD)
+            hWndPanel = GetWindow(hWndPanel, GW_CHILD)
             ' save the selection to the clipboard
             SelectionToClipboard(hWndPanel)
         End If
