@@ -463,11 +463,6 @@ Partial Module MainModule
       While True
         '' Attempt to open a connection to the selected bible module
         Try
-          If Not oReader Is Nothing Then oReader.Dispose()
-          If Not oCommand Is Nothing Then oCommand.Dispose()
-          If Not oConnection Is Nothing Then oConnection.Dispose()
-          oReader = Nothing
-          oCommand = Nothing
           oConnection = New SqlCeConnection(sConnection)
           oConnection.Open()
 
@@ -496,6 +491,8 @@ Partial Module MainModule
           ' Each retry opens a new connection. The loop ends only on success, on a non-retryable
           ' error, or when the busy counter gives up.
           If TypeOf exc Is SqlCeException AndAlso SqlCeExceptionTryAgain(CType(exc, SqlCeException)) Then
+            If Not oReader Is Nothing Then oReader.Close()
+            If Not oConnection Is Nothing Then oConnection.Close()
             Continue While
           Else
             Exit While

@@ -774,12 +774,8 @@ NextRecord:
                 Catch ex As Exception
 
                     If SqlCeExceptionTryAgain(ex) = True Then
-                        If Not srReader Is Nothing Then srReader.Dispose()
-                        If Not sdCommand Is Nothing Then sdCommand.Dispose()
-                        If Not scConnection Is Nothing Then scConnection.Dispose()
-                        srReader = Nothing
-                        sdCommand = Nothing
-                        scConnection = Nothing
+                        If Not srReader Is Nothing Then srReader.Close()
+                        If Not scConnection Is Nothing Then scConnection.Close()
                         SearchList = New SearchesCollection
                         Me.ListBoxSearch.Items.Clear()
                         Continue Do
