@@ -367,7 +367,7 @@ Partial Public Class BookmarksForm
 					Exit Do
 
 				Catch exp As Exception
-					If SqlCeExceptionTryAgain(CType(exp, SqlCeException)) = True Then
+					If SqlCeExceptionTryAgain(exp) = True Then
 						If Not SqlReader Is Nothing Then SqlReader.Close()
 						If Not SqlCeConn Is Nothing Then SqlCeConn.Close()
 						ListViewBookmarks.Items.Clear()

@@ -185,7 +185,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -242,7 +242,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -294,7 +294,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -345,7 +345,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -403,7 +403,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -461,7 +461,7 @@ Partial Module MainModule
 
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -504,7 +504,7 @@ Partial Module MainModule
                     oCommand.ExecuteNonQuery()
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -550,7 +550,7 @@ Partial Module MainModule
                     oCommand.ExecuteNonQuery()
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -596,7 +596,7 @@ Partial Module MainModule
                     oCommand.ExecuteNonQuery()
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -643,7 +643,7 @@ Partial Module MainModule
                     oCommand.ExecuteNonQuery()
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else
@@ -686,7 +686,7 @@ Partial Module MainModule
                     oCommand.ExecuteNonQuery()
                     Exit Do
                 Catch sqlExcept As Exception
-                    If SqlCeExceptionTryAgain(CType(sqlExcept, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(sqlExcept) = True Then
                         If oConnection Is Nothing = False Then oConnection.Close()
                         Continue Do
                     Else

@@ -30,7 +30,7 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(eException) Then
                         If Not (objConnection Is Nothing) Then objConnection.Close()
                         Continue Do
                     End If
@@ -75,7 +75,7 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(eException) Then
                         If Not (objConnection Is Nothing) Then objConnection.Close()
                         Continue Do
                     End If
@@ -149,7 +149,7 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(eException) Then
                         If Not (objConnection Is Nothing) Then objConnection.Close()
                         Continue Do
                     End If
@@ -205,7 +205,7 @@ Partial Module MainModule
                     objCommand.ExecuteNonQuery()
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(eException) Then
                         If Not (objConnection Is Nothing) Then objConnection.Close()
                         Continue Do
                     End If
@@ -289,7 +289,7 @@ Partial Module MainModule
                         End If 'objReader.Read
                         Exit Do
                     Catch eException As Exception
-                        If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                        If SqlCeExceptionTryAgain(eException) Then
                             If Not (objReader Is Nothing) Then objReader.Close()
                             If Not (objConnection Is Nothing) Then objConnection.Close()
                             Continue Do
@@ -374,7 +374,7 @@ Partial Module MainModule
                     End While 'objReader.Read
                     Exit Do
                 Catch eException As Exception
-                    If SqlCeExceptionTryAgain(CType(eException, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(eException) Then
                         If Not (objReader Is Nothing) Then objReader.Close()
                         If Not (objConnection Is Nothing) Then objConnection.Close()
                         objComboBox.Items.Clear()

@@ -337,10 +337,11 @@ Partial Module MainModule
   ''' <summary>
   ''' Shows one message box for each error in the collection, not one for the whole exception.
   ''' </summary>
-  Sub SqlCeExceptionHandling(ByVal e As SqlCeException)
-    ' Enumerate through the errors in the SqlCeErrorCollection
+  Sub SqlCeExceptionHandling(ByVal e As Exception)
+    ' Enumerate through the errors in the SqlCeErrorCollection; any other exception has none
+    If Not TypeOf e Is SqlCeException Then Exit Sub
     Dim sError As SqlCeError
-    Dim errorCollection As SqlCeErrorCollection = e.Errors
+    Dim errorCollection As SqlCeErrorCollection = CType(e, SqlCeException).Errors
     Dim bldErrorMessage As New StringBuilder()
 
     ' Any failure while formatting an error is skipped so the remaining errors are still shown.
@@ -380,11 +381,12 @@ Partial Module MainModule
   ''' busy parameter seen three times in a row returns False and resets the counter, so one cause
   ''' gets at most two retries. Any other error returns False without touching the counter.
   ''' </summary>
-  Public Function SqlCeExceptionTryAgain(ByVal exc As SqlCeException) As Boolean
+  Public Function SqlCeExceptionTryAgain(ByVal exc As Exception) As Boolean
+    If Not TypeOf exc Is SqlCeException Then Return False
     On Error Resume Next
 
     ' Take the first error in the SqlCeErrorCollection
-    Dim SQLerror As SqlCeError = exc.Errors(0)
+    Dim SQLerror As SqlCeError = CType(exc, SqlCeException).Errors(0)
     If SQLerror.NativeError = 25017 Then    '' Database file is busy
       ' A different parameter starts a new count at 1.
       If SQLerror.ErrorParameters(0).ToString() = j Then
@@ -490,7 +492,7 @@ Partial Module MainModule
         Catch exc As Exception
           ' Each retry opens a new connection. The loop ends only on success, on a non-retryable
           ' error, or when the busy counter gives up.
-          If TypeOf exc Is SqlCeException AndAlso SqlCeExceptionTryAgain(CType(exc, SqlCeException)) Then
+          If TypeOf exc Is SqlCeException AndAlso SqlCeExceptionTryAgain(exc) Then
             If Not oReader Is Nothing Then oReader.Close()
             If Not oConnection Is Nothing Then oConnection.Close()
             Continue While

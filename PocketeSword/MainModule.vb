@@ -187,8 +187,8 @@ retry:
             decID = CType(cm.ExecuteScalar(), SqlTypes.SqlDecimal)
             nId = Convert.ToInt32(decID.ToDouble())
         Catch ex As Exception
-            SqlCeExceptionHandling(CType(ex, SqlCeException))
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            SqlCeExceptionHandling(ex)
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -229,7 +229,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -267,7 +267,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -305,7 +305,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -343,7 +343,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -381,7 +381,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If
@@ -481,7 +481,7 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
         Catch ex As Exception
-            If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+            If SqlCeExceptionTryAgain(ex) Then
                 If Not cn Is Nothing Then cn.Close()
                 GoTo retry
             End If

@@ -371,7 +371,7 @@ Public Class MemorizeForm
                     End While
                     Exit While
                 Catch ex As Exception
-                    If SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                    If SqlCeExceptionTryAgain(ex) Then
                         If Not (srMemory Is Nothing) Then srMemory.Close()
                         If Not (scntMemory Is Nothing) Then scntMemory.Close()
                         Memorize.Clear()

@@ -237,7 +237,7 @@ Partial Public Class PrayerForm
                     Loop
                     Exit Do
                 Catch ex As Exception
-                    If Not SqlCeExceptionTryAgain(CType(ex, SqlCeException)) Then
+                    If Not SqlCeExceptionTryAgain(ex) Then
                         Exit Do
                     End If
                     If Not dtr Is Nothing Then dtr.Close()

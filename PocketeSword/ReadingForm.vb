@@ -517,7 +517,7 @@ Public Class ReadingForm
 
                     Exit Do
                 Catch oException As Exception
-                    If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(oException) = True Then
                         If Not oReader Is Nothing Then oReader.Close()
                         If Not Cnxn Is Nothing Then Cnxn.Close()
                         sbReading.Remove(0, sbReading.Length)
@@ -572,7 +572,7 @@ Public Class ReadingForm
                     IsReadingCompleted = CBool(Cmnd.ExecuteScalar())
                     Exit Do
                 Catch oException As Exception
-                    If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(oException) = True Then
                         If Not Cnxn Is Nothing Then Cnxn.Close()
                         Continue Do
                     End If
@@ -622,7 +622,7 @@ Public Class ReadingForm
 
                     Exit Do
                 Catch oException As Exception
-                    If SqlCeExceptionTryAgain(CType(oException, SqlCeException)) = True Then
+                    If SqlCeExceptionTryAgain(oException) = True Then
                         If Not oReader Is Nothing Then oReader.Close()
                         If Not Cnxn Is Nothing Then Cnxn.Close()
                         Continue Do

@@ -342,7 +342,7 @@ ConnectionErr:   ' try to connect to the database
         Catch oEx As Exception
 
             ' try to connect again if the exception allows it
-            If SqlCeExceptionTryAgain(CType(oEx, System.Data.SqlServerCe.SqlCeException)) = True Then
+            If SqlCeExceptionTryAgain(oEx) = True Then
                 If Not sqldr Is Nothing Then sqldr.Close()
                 If Not sqlcon Is Nothing Then sqlcon.Close()
                 Me.ComboBoxRequests.Items.Clear()

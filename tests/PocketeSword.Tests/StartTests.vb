@@ -22,6 +22,22 @@ Public Class StartTests
         [Stop]()
     End Sub
 
+    <Fact>
+    Public Sub ABibleModuleThatCannotBeReadIsReportedAndTheOthersStillLoad()
+        Dim sFolder As String = NewFolder()
+        MakeBible(sFolder, "KJV", True, True, 43, 3, 16, "For God so loved the world")
+        Start(sFolder)
+        Execute(MakeBible(sFolder, "AAA", True, True, 43, 3, 16, "For God so loved"), "UPDATE Details SET Description = NULL")
+        Dim asTexts As New List(Of String)
+        AnswerMessageBox("OK", asTexts)
+        Bibles = New BiblesCollection
+        FillBiblesCollection()
+        Assert.Equal({"Error opening Bible module '" & Path.Combine(sFolder, "AAA.bbl") & "'."}, asTexts)
+        Assert.Equal(1, Bibles.Count)
+        Assert.Equal("KJV", Bibles(0).Abbreviation)
+        [Stop]()
+    End Sub
+
 End Class
 
 Public Class InputPanelTests
