@@ -34,6 +34,9 @@ Partial Module MainModule
                     Dim sWord As String
                     sWord = Mid$(sText, nStart, (nNext - nStart))
                     sBuilder.Append("<hebrew>" + MakeRightToLeft(sWord) + "</hebrew>")
+                Else
+                    sBuilder.Append(Mid$(sText, nStart, nEnd - (nStart - 1)))
+                    Exit While
                 End If
                 nStart = nNext + 9
             End If
@@ -70,7 +73,7 @@ Partial Module MainModule
                         sReference = Mid$(sText, nStart, (nNext - nStart))
                         sBuilder.Append(BuildReferenceLink(sReference))
                     Else
-                        nNext = nStart
+                        sBuilder.Append(Mid$(sText, nStart, nNext - nStart))
                     End If
                 Else
                     sBuilder.Append(Mid$(sText, nStart, nEnd - (nStart - 1)))
@@ -109,6 +112,9 @@ Partial Module MainModule
                     Dim sStrong As String
                     sStrong = (Mid$(sText, nStart, (nNext - nStart)))
                     sBuilder.Append(BuildStrongLink(sStrong, nBookID))
+                Else
+                    sBuilder.Append(Mid$(sText, nStart, nEnd - (nStart - 1)))
+                    Exit While
                 End If
                 nStart = nNext + 7
             End If

@@ -10,7 +10,7 @@ Public Class MainWindowStudyTests
     Private Function StartWithModules() As MainForm
         MakeBible(m_sFolder, "KJV", True, True, 1, 1, 1, "In the beginning<link>7225</link> God created", 1, 2, 1, "Thus the heavens were finished", _
                   43, 3, 16, "For God<link>2316</link> so loved the world")
-        MakeCommentary(m_sFolder, "MHC", 43, 3, 16, 16, "God's love. See <link>Gen_1:1</link>", 1, 1, 1, 1, "Creation.")
+        MakeCommentary(m_sFolder, "MHC", 43, 3, 16, 16, "God's love. See <link>Gen_1:1</link> and <link>Gen_1:1-2:3; Joh_1:1-5</link>", 1, 1, 1, 1, "Creation.")
         MakeDictionary(m_sFolder, "SGD", True, "H7225", "beginning, first. <link>Gen_1:1</link>", "G2316", "a deity, God")
         Return Start(m_sFolder)
     End Function
@@ -35,11 +35,20 @@ Public Class MainWindowStudyTests
     Public Sub CommentaryTabShowsTheVerseAndGoFollowsItsCrossReference()
         Dim oMain As MainForm = StartWithModules()
         ShowTab(oMain, oMain.TabPageCommentary)
-        Assert.Contains("God's love", Shown(oMain.HtmlViewerCommentary))
+        Assert.Contains("God's love. See Gen_1:1 and Gen_1:1-2:3; Joh_1:1-5", Shown(oMain.HtmlViewerCommentary))
         Assert.Contains("Gen 1:1|", FollowLink(oMain.HtmlViewerCommentary, "Gen_1:1", 0))
         Assert.Equal(oMain.TabPageBible, oMain.TabControlResources.SelectedTab)
         Assert.Equal("Gen 1:1", oMain.ButtonReference.Text)
         Assert.Contains("In the beginning", Shown(oMain.HtmlViewerBible))
+    End Sub
+
+    <Fact>
+    Public Sub AnOpeningTagWithNoClosingOneEndsTheConversionWithTheRestOfTheText()
+        Dim sResult As String = Nothing
+        Dim oRun As New Threading.Thread(Sub() sResult = ConvertHebrewWords("a <hebrew>b").ToString() & "|" & ConvertStrongLinks("c <link>d", 43).ToString()) With {.IsBackground = True}
+        oRun.Start()
+        oRun.Join(5000)
+        Assert.Equal("a b|c d", sResult)
     End Sub
 
     <Fact>
