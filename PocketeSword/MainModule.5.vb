@@ -167,7 +167,7 @@ Partial Module MainModule
         sb.Append("<p class=""title"">" & oVolume.Description & "</p>")
 
         'Connect to the database
-        sConnectionString = "Persist Security Info=False; Data Source=" & oVolume.Path & ""
+        sConnectionString = "Persist Security Info=False; Data Source=" & oVolume.Path & "; Password=" & oVolume.Password & ";"
         Try
             While True
                 Try
@@ -603,7 +603,7 @@ Partial Module MainModule
         sb.Append("<p class=""title"">" & oVolume.Description & "</p>")
 
         'Connect to the database
-        sConnectionString = "Persist Security Info=False; Data Source=" & oVolume.Path & ""
+        sConnectionString = "Persist Security Info=False; Data Source=" & oVolume.Path & "; Password=" & oVolume.Password & ";"
         Try
             While True
                 Try

@@ -349,7 +349,7 @@ Partial Module MainModule
         Dim oDictionary As VolumeClass = Dictionaries(g_sDictionaryKey)
         oReturn.Append("<p class=""title"">" & oDictionary.Description & "</p>")
 
-        sConnect = "Persist Security Info=False; Data Source=" & oDictionary.Path & ""
+        sConnect = "Persist Security Info=False; Data Source=" & oDictionary.Path & "; Password=" & oDictionary.Password & ";"
         Try
             Do
                 Try
