@@ -170,7 +170,7 @@ Partial Module MainModule
         Dim cm As New SqlCeCommand()
         Dim sSQL As String
         Dim nId As Integer
-        Dim decID As SqlTypes.SqlDecimal
+        Dim decID As Decimal
 
         Cursor.Current = Cursors.WaitCursor
 
@@ -184,8 +184,8 @@ retry:
             cm = New SqlCeCommand(sSQL, cn)
             cm.ExecuteNonQuery()
             cm.CommandText = "SELECT @@IDENTITY"
-            decID = CType(cm.ExecuteScalar(), SqlTypes.SqlDecimal)
-            nId = Convert.ToInt32(decID.ToDouble())
+            decID = CType(cm.ExecuteScalar(), Decimal)
+            nId = Convert.ToInt32(decID)
         Catch ex As Exception
             SqlCeExceptionHandling(ex)
             If SqlCeExceptionTryAgain(ex) Then

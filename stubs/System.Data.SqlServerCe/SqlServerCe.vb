@@ -8,7 +8,7 @@
 ' behaviour:
 '   - SQL text passes through to SQLite. Two dialect points are translated: a column
 '     "INT IDENTITY(1,1) PRIMARY KEY" becomes an auto-numbered INTEGER PRIMARY KEY, and
-'     "@@IDENTITY" becomes last_insert_rowid(), returned by ExecuteScalar as a SqlDecimal.
+'     "@@IDENTITY" becomes last_insert_rowid(), returned by ExecuteScalar as a Decimal.
 '   - Text compares case-insensitively (SQL Server Compact's default collation): text columns of
 '     tables created here get COLLATE NOCASE, and TableDirect ranges and Seek compare text without
 '     case (ASCII letters, as SQLite's NOCASE does).
@@ -25,7 +25,6 @@ Option Explicit On
 Imports System.Collections
 Imports System.Collections.Generic
 Imports System.Data.Common
-Imports System.Data.SqlTypes
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -395,7 +394,7 @@ Namespace System.Data.SqlServerCe
             End Try
         End Function
 
-        ''' <summary>The first column of the first row, or Nothing; @@IDENTITY comes as SqlDecimal.</summary>
+        ''' <summary>The first column of the first row, or Nothing; @@IDENTITY comes as Decimal (numeric), as from SQL Server Compact.</summary>
         Public Function ExecuteScalar() As Object
             Try
                 Dim result As Object = Nothing
@@ -405,7 +404,7 @@ Namespace System.Data.SqlServerCe
                     End Using
                 End Using
                 If AtAtIdentity.IsMatch(CommandText) AndAlso result IsNot Nothing AndAlso Not TypeOf result Is DBNull Then
-                    result = New SqlDecimal(Convert.ToInt64(result))
+                    result = Convert.ToDecimal(result)
                 End If
                 Return result
             Catch ex As Exception

@@ -128,6 +128,8 @@ Public Class StudyToolTests
     Public Sub DeletingABookmarkJustAddedDeletesThatOne()
         Dim sFolder As String = Nothing
         Dim oMain As MainForm = StartOnBible(sFolder)
+        Dim asMessages As New List(Of String)
+        Dim oAnswer As Timer = AnswerMessageBox("OK", asMessages, True)
         WhenShown(Of BookmarksForm)(Sub(f) TapWhereShown(f.ButtonAdd))
         Press(oMain.ToolBarButtonBookmarks)
         Tap(PictureButtons(oMain.PanelBible)(1))
@@ -139,6 +141,8 @@ Public Class StudyToolTests
                                         TapWhereShown(PictureButtons(f)(0))
                                     End Sub)
         Press(oMain.ToolBarButtonBookmarks)
+        oAnswer.Dispose()
+        Assert.Empty(asMessages)
         [Stop]()
         oMain = Start(sFolder)
         Dim asItems As String() = Nothing
