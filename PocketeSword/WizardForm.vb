@@ -280,6 +280,12 @@ Public Class WizardForm
                     objConnection = New SqlCeConnection(sConnectionString)
                     objConnection.Open()
 
+                    ' a retried attempt starts again from an empty plan
+                    objCommand = New SqlCeCommand("DELETE FROM Readings", objConnection)
+                    objCommand.ExecuteNonQuery()
+                    objCommand.CommandText = "DELETE FROM Details"
+                    objCommand.ExecuteNonQuery()
+
                     sSQL = "INSERT INTO Details (Sunday, Monday, Tuesday, Wednesday, Thursday, Friday, Saturday, Comments) VALUES (" & Convert.ToByte(CheckBoxSunday.Checked) & ", " & Convert.ToByte(CheckBoxMonday.Checked) & ", " & Convert.ToByte(CheckBoxTuesday.Checked) & ", " & Convert.ToByte(CheckBoxWednesday.Checked) & ", " & Convert.ToByte(CheckBoxThursday.Checked) & ", " & Convert.ToByte(CheckBoxFriday.Checked) & ", " & Convert.ToByte(CheckBoxSaturday.Checked) & ", @Comments)"
                     objCommand = New SqlCeCommand(sSQL, objConnection)
                     objCommand.Parameters.Add(New SqlCeParameter("@Comments", TextBoxDetails.Text))
@@ -287,6 +293,8 @@ Public Class WizardForm
                     objCommand.Parameters.Clear()
 
                     nReadingDayCount = 1
+                    nCurrentReading = 0
+                    nReadingsChapters = 0
 
                     Dim objTreeNode As TreeNode
                     For Each objTreeNode In TreeViewWizard.Nodes.Item(0).Nodes.Item(0).Nodes
