@@ -359,7 +359,7 @@ ConnectionErr:   ' try to connect to the database
         With Me.ComboBoxRequests
             .Enabled = True
             .Visible = True
-            .SelectedIndex = nSelectedIndex
+            If .Items.Count > 0 Then .SelectedIndex = nSelectedIndex
         End With
 
         If sqlcmd IsNot Nothing Then sqlcmd.Dispose()
