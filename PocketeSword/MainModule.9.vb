@@ -492,7 +492,7 @@ Partial Module MainModule
         Catch exc As Exception
           ' Each retry opens a new connection. The loop ends only on success, on a non-retryable
           ' error, or when the busy counter gives up.
-          If TypeOf exc Is SqlCeException AndAlso SqlCeExceptionTryAgain(exc) Then
+          If SqlCeExceptionTryAgain(exc) Then
             If Not oReader Is Nothing Then oReader.Close()
             If Not oConnection Is Nothing Then oConnection.Close()
             Continue While
